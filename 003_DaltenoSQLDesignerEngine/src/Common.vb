@@ -1110,9 +1110,11 @@ Public Class Common
         WhereClause = 0
         HavingClause = 1
         ''' <summary>
-        ''' The values are explicit, and 2 is not used.
+        ''' The values are explicit. The Engine creates only WhereClause and Parameters groups.
         ''' </summary>
+        Combo = 2
         Parameters = 3
+        Join = 4
     End Enum
     Public Enum ConjunctionTypes
         ANDConjunction
@@ -1178,6 +1180,8 @@ Public Class Common
         FieldElement
         FunctionElement
         GroupElement
+        MenuCaption
+        Variables
     End Enum
     Public Enum SchemaPresentationModes
         FlatListElements
@@ -1212,6 +1216,7 @@ Public Class Common
         MySQLDatabase
         PostgreSQLDatabase
         Oracle9PlusDatabase
+        PresetAutoDetect = -1
     End Enum
 
     Public Enum DatabaseEscapeCharTypes
@@ -1352,9 +1357,11 @@ Public Class Common
 
     Public Interface IEngineObject
         ReadOnly Property UIObject() As IUIObject
+        ReadOnly Property DisplayName() As String
     End Interface
 
     Public Interface IEngineGroup
+        Inherits IEngineObject
         Function ChildHeight() As Integer
         ReadOnly Property ParentUI() As IUIGroup
     End Interface
@@ -1431,6 +1438,7 @@ Public Class Common
 
     Public Interface IConditionEngine
         Sub ToXML(ByVal xmlwriter As XmlWriter)
+        Property Parent As Query.cConditionGroup
     End Interface
 
     Public Structure StringTriplet

@@ -369,7 +369,7 @@ Namespace Query
             End Get
         End Property
 
-        Public Property DisplayName() As String
+        Public Property DisplayName() As String Implements IEngineObject.DisplayName
             Get
                 If Field Is Nothing Then
                     Return String.Empty
@@ -706,7 +706,7 @@ Namespace Query
         End Property
 
 
-        Public Property DisplayName() As String
+        Public Property DisplayName() As String Implements IEngineObject.DisplayName
             Get
                 Return Nothing
             End Get

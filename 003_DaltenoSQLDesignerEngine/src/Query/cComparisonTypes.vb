@@ -145,10 +145,18 @@ Public Class cComparisonType
         End Set
     End Property
 
-    Public ReadOnly Property IsGlobal() As Boolean
+    ''' <summary>
+    ''' Changing the scope marks both the old and the new scope as needing a save.
+    ''' </summary>
+    Public Property IsGlobal() As Boolean
         Get
             Return _comparisonGlobal
         End Get
+        Set(ByVal value As Boolean)
+            NeedsSave = True
+            _comparisonGlobal = value
+            NeedsSave = True
+        End Set
     End Property
 
     ''' <summary>
@@ -391,6 +399,10 @@ Public Class cComparisonTypes
             Throw New ArgumentException("Unable to successfully parse a valid XML cComparisonType object from the supplied XMLS.", ex)
         End Try
     End Sub
+    Public Sub Remove(ByVal ComparisonType As cComparisonType)
+        Me.List.Remove(ComparisonType)
+        NeedsSave(ComparisonType.IsGlobal) = True
+    End Sub
     Private Sub AddXMLNodeHelper(ByVal XMLNode As XmlNode)
         Me.Add(New cComparisonType(XMLNode))
     End Sub
@@ -550,9 +562,9 @@ Public Class cComparisonTypes
             locAR = ForThisField.ComparisonTypeList
 
             For Each CT As cComparisonType In Me
-                ' An Unknown field type skips the applies-to test; a non-null field list further
+                ' An unspecified (NotSpecified) field type skips the applies-to test; a non-null field list further
                 ' limits results to exact, case-sensitive name matches.
-                If (ForThisField.FieldDataType = Common.fieldDataTypes.Unknown OrElse CT.AppliesTo(ForThisField.FieldDataType) = True) AndAlso _
+                If (ForThisField.FieldDataType = Common.fieldDataTypes.NotSpecified OrElse CT.AppliesTo(ForThisField.FieldDataType) = True) AndAlso _
                   (locAR Is Nothing OrElse Array.IndexOf(locAR, CT.ComparisonTypeName) >= 0) Then
                     locOut(locI) = CT
                     locI += 1

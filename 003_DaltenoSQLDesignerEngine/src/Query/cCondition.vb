@@ -153,7 +153,7 @@ Namespace Query
         End Sub
         Friend Sub CreateUIObjects()
             'create GUI objects - if applicable
-            If _query.HasCriteriaGUI AndAlso (_myParent.Mode = Common.ConditionsModes.Normal OrElse _
+            If _query.HasCriteriaGUI AndAlso (_myParent.Mode = Common.ConditionsModes.WhereClause OrElse _
                 _myParent.Mode = Common.ConditionsModes.Parameters) Then
                 'create the actual physical objects which will be upgraded by the criteria control
                 _UIObject = _query.CriteriaGUI.CreateRow(Me)
@@ -472,7 +472,7 @@ Namespace Query
             End Get
         End Property
 
-        Public Property DisplayName As String
+        Public Property DisplayName As String Implements Common.IEngineObject.DisplayName
             Get
                 If ComparisonField Is Nothing Then Return String.Empty
 
@@ -605,7 +605,7 @@ Namespace Query
             End Get
         End Property
 
-        Public Property Parent As cConditionGroup
+        Public Property Parent As cConditionGroup Implements Common.IConditionEngine.Parent
             Get
                 Parent = Me._myParent
             End Get
@@ -825,6 +825,11 @@ Namespace Query
             End Get
         End Property
 #End Region
+
+        ''' <summary>
+        ''' Arguments that a custom editor keeps with the condition.
+        ''' </summary>
+        Public Property CustomArguments As Object
 
         Public Property EditorDisplayText() As String()
             Get

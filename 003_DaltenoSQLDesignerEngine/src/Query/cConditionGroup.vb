@@ -344,7 +344,7 @@ Namespace Query
             End Get
         End Property
 
-        Public Property Parent() As cConditionGroup
+        Public Property Parent() As cConditionGroup Implements IConditionEngine.Parent
             Get
                 Return _myParent
             End Get
@@ -367,7 +367,7 @@ Namespace Query
             End Set
         End Property
 
-        Public Property DisplayName() As String
+        Public Property DisplayName() As String Implements IEngineObject.DisplayName
             Get
                 ' The getter derives a conjunction word from GroupBehavior and never reads
                 ' _groupName. The setter stores _groupName, which ToXML writes as GroupName.

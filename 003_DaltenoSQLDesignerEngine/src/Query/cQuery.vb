@@ -487,11 +487,11 @@ Namespace Query
             Select Case LCase(ParentNode.LocalName)
                 Case "conditiongroup"
                     objCondition = New cConditionGroup(ParentNode, Me, ParentGroup, ConditionsModes.WhereClause)
-                    ParentGroup.AddCondition(objCondition)
+                    ParentGroup.AddCondition(CType(objCondition, cConditionGroup))
 
                 Case "condition"
                     objCondition = New cCondition(ParentNode, Me, ParentGroup)
-                    If CType(objCondition, cCondition).ComparisonField IsNot Nothing Then ParentGroup.AddCondition(objCondition)
+                    If CType(objCondition, cCondition).ComparisonField IsNot Nothing Then ParentGroup.AddCondition(CType(objCondition, cCondition))
                 Case Else
                     Exit Sub
             End Select
@@ -1610,7 +1610,7 @@ Namespace Query
                 csbList.Append(" ) ")
                 C4Text.ReplaceToken("@l", csbList.ToString, csb)
             Else ' If multiple value and multiple value position is not specified...
-                If cnd.NumConditionValues < i - 1 And cnd.ValueSourceType <> ValueSourceTypes.FunctionResult And cnd.ValueSourceType <> ValueSourceTypes.FieldValue Then
+                If cnd.NumConditionValues < i - 2 And cnd.ValueSourceType <> ValueSourceTypes.FunctionResult And cnd.ValueSourceType <> ValueSourceTypes.FieldValue Then
                     BuildErrorLog(cnd, "Condition does not have a value assigned.", False, ErrLog)
                     If Not cnd.uiobject Is Nothing Then cnd.uiobject.ShowAsInvalid = True
                     Return String.Empty
@@ -2687,7 +2687,7 @@ Namespace Query
                         Else
 
                             Try
-                                If cSchema.DatabaseTopLimitSpecification = TopLimitSpecificationTypes.TopSpec OrElse _
+                                If cSchema.DatabaseTopLimitSpecification = TopLimitSpecificationTypes.SQLServerSpec OrElse _
                                      cSchema.DatabaseTopLimitSpecification = TopLimitSpecificationTypes.MSAccessSpec Then
 
                                     If Not Top Is Nothing AndAlso Top.Length > 0 AndAlso Top.ToLower <> "all" Then
@@ -2860,10 +2860,10 @@ Namespace Query
                     ' TOP value added on to the end
                     If ISSQLPart(SQLParts.SelectPart, SQLPart) Then
                         ' Row limits for the other dialects go at the end, after ORDER BY. A "%"
-                        ' limit is accepted only for the TopSpec dialect; elsewhere it is a fatal
+                        ' limit is accepted only for the SQLServerSpec dialect; elsewhere it is a fatal
                         ' error.
                         If Not Top Is Nothing AndAlso Len(Top) > 0 AndAlso Top.Trim.ToLower <> "all" Then
-                            If Top.IndexOf("%") >= 0 AndAlso cSchema.DatabaseTopLimitSpecification <> TopLimitSpecificationTypes.TopSpec Then
+                            If Top.IndexOf("%") >= 0 AndAlso cSchema.DatabaseTopLimitSpecification <> TopLimitSpecificationTypes.SQLServerSpec Then
                                 BuildErrorLog(Nothing, "This database does not support '%' as a specification for the number of rows returned", True, ErrLog)
                             Else
                                 Select Case cSchema.DatabaseTopLimitSpecification
@@ -2880,7 +2880,7 @@ Namespace Query
                                         sqls.Insert(0, "SELECT * FROM(")
                                         sqls.Append(") WHERE ROWNUM <= ").Append(Top.ToString()).Append(" ")
                                     Case Else
-                                        ' Do Nothing. LimitSpecificationTypes.TopSpec handled elsewhere.  Other DBs don't support a LIMIT Spec
+                                        ' Do Nothing. LimitSpecificationTypes.SQLServerSpec handled elsewhere.  Other DBs don't support a LIMIT Spec
                                 End Select
                             End If
                         End If

@@ -60,7 +60,7 @@ Namespace Schema
             If WithDelimiters AndAlso FieldType <> [Common].fieldTypes.ValueField Then
                 Return "(" & Me.CalcExpression & ")"
             Else
-                Return String.Concat(Table(WithDelimiters), ".", FieldNameWithDelimiters(useNameBypass))
+                Return String.Concat(Table.AliasName(WithDelimiters), ".", FieldNameWithDelimiters(useNameBypass))
             End If
         End Function
         <Description("The Full Name of the field, including its table, in dot notation."), Category("Field")>

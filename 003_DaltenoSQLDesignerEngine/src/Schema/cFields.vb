@@ -1,4 +1,4 @@
-Imports Dalteno.SQLDesigner.Engine.Schema.Common
+Imports Dalteno.SQLDesigner.Engine.Common
 Imports Dalteno.SQLDesigner.Engine.Schema
 Imports Dalteno.SQLDesigner.Engine.Query
 

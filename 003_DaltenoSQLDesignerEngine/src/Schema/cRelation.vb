@@ -1,5 +1,5 @@
 Imports System.Text
-Imports Dalteno.SQLDesigner.Engine.Schema.Common
+Imports Dalteno.SQLDesigner.Engine.Common
 Imports Dalteno.SQLDesigner.Engine.Query
 Imports Dalteno.SQLDesigner.Engine.Schema
 
@@ -458,7 +458,7 @@ Namespace Schema
         sqls.Append(ChildTable.ActualTableNameWithDelimiters(schemaParams, errLog)).Append(" "c)
         ' The alias is written unless the table is a standard view whose actual name already
         ' matches its alias.
-        If ChildTable.TableType <> SchemaTableType.StandardView OrElse ChildTable.ActualTableName.ToLower.Trim <> ChildTable.AliasName.ToLower.Trim Then
+        If ChildTable.TableType <> tableTypes.Table OrElse ChildTable.ActualTableName.ToLower.Trim <> ChildTable.AliasName.ToLower.Trim Then
           'Only alias if it is a source view with a different alias name
           'or not a view
           sqls.Append(DBDelim(ChildTable.AliasName, True, False)).Append(" "c)
@@ -466,7 +466,7 @@ Namespace Schema
       Else
         'Inversion of the join (ie the ParentTable and ChildTable defined here are reversed in the query)
         sqls.Append(ParentTable.ActualTableNameWithDelimiters(schemaParams, errLog)).Append(" "c)
-        If ParentTable.TableType <> SchemaTableType.StandardView OrElse ParentTable.ActualTableName.Trim <> ParentTable.AliasName.Trim Then
+        If ParentTable.TableType <> tableTypes.Table OrElse ParentTable.ActualTableName.Trim <> ParentTable.AliasName.Trim Then
           'Only alias if it is a source view with a different alias name
           'or not a view
           sqls.Append(DBDelim(ParentTable.AliasName, True, False)).Append(" "c)

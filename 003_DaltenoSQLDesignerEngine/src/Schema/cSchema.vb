@@ -601,7 +601,7 @@ Namespace Schema
 				' This is also True when the comparison type collection, indexed with False,
 				' reports True. Setting NeedsSaving to False therefore does not guarantee that
 				' False is read back.
-				Return Me._dirty Or (Me._comparisonTypes IsNot Nothing AndAlso Me._comparisonTypes(False))
+				Return Me._dirty Or (Me._comparisonTypes IsNot Nothing AndAlso Me._comparisonTypes.NeedsSave(False))
 			End Get
 			Set(ByVal value As Boolean)
 				Me._dirty = value

@@ -144,7 +144,7 @@ Namespace Schema
 
                     Dim valuedel As String
                     Select Case cond.ComparisonField.FieldDataType
-                        Case fieldDataTypes.CharacterType, fieldDataTypes.MemoType
+                        Case fieldDataTypes.StringType
                             valuedel = "'"
                         Case fieldDataTypes.DateType
                             valuedel = cSchema.DatabaseDateDelimiterChar

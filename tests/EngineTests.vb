@@ -1,0 +1,106 @@
+Imports System.Data
+Imports System.IO
+Imports Dalteno.SQLDesigner.Engine
+Imports Dalteno.SQLDesigner.Engine.Common
+Imports Dalteno.SQLDesigner.Engine.Query
+Imports Dalteno.SQLDesigner.Engine.Schema
+Imports Xunit
+
+' The database dialect settings of cSchema are Shared, so the Engine tests run one at a time.
+<Collection("Engine")>
+Public Class EngineTests
+
+    Public Shared ReadOnly GlobalSettingsFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SQLDesigner.gxml")
+
+    ''' <summary>Customers 1-n Orders, as a DataSet with one DataRelation.</summary>
+    Public Shared Function NewSampleSchema() As cSchema
+        Dim ds As New DataSet("Sample")
+        Dim customers As DataTable = ds.Tables.Add("Customers")
+        customers.Columns.Add("CustomerID", GetType(Integer))
+        customers.Columns.Add("Full Name", GetType(String))
+        Dim orders As DataTable = ds.Tables.Add("Orders")
+        orders.Columns.Add("OrderID", GetType(Integer))
+        orders.Columns.Add("CustomerID", GetType(Integer))
+        orders.Columns.Add("Amount", GetType(Decimal))
+        ds.Relations.Add("CustomerOrders", customers.Columns("CustomerID"), orders.Columns("CustomerID"), False)
+        cSchema.GlobalSettingsFilePath = GlobalSettingsFile
+        Return New cSchema(ds, Nothing)
+    End Function
+
+    ''' <summary>SELECT Customers.Name, Orders.Amount WHERE Customers.Name = value.</summary>
+    Public Shared Function NewSampleQuery(ByVal schema As cSchema, ByVal comparison As String, ByVal ParamArray values() As String) As cQuery
+        Dim q As New cQuery(schema)
+        For Each name As String In {"Orders.Amount", "Customers.Full Name"}
+            Dim rf As cReturnField = q.ReturnFields.NewReturnField()
+            q.ReturnFields.Add(rf)
+            rf.FieldName = name
+        Next
+        Dim cnd As cCondition = q.WhereConditions.NewCondition()
+        cnd.ComparisonField = schema.FindFieldByName("Customers.Full Name", False)
+        cnd.ComparisonTypeName = comparison
+        For i As Integer = 0 To values.Length - 1
+            cnd.ConditionValue(i) = values(i)
+        Next
+        Return q
+    End Function
+
+    <Fact>
+    Public Sub QueryWritesFieldsJoinAndDelimitedValueInMySQLDialect()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim sql As String = NewSampleQuery(NewSampleSchema(), "equals", "O'Hara").SQL()
+
+        Assert.Contains("Customers.`Full Name`", sql)
+        Assert.Contains("Orders.Amount", sql)
+        Assert.Matches("Customers INNER JOIN Orders ON Customers.CustomerID\s*=\s*Orders.CustomerID", sql)
+        Assert.Matches("WHERE[\s(]*Customers.`Full Name` = 'O''Hara'", sql)
+    End Sub
+
+    <Fact>
+    Public Sub QueryWritesAccessDialectDelimiters()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MSAccessDatabase
+        Dim sql As String = NewSampleQuery(NewSampleSchema(), "equals", "Smith").SQL()
+
+        Assert.Matches("WHERE[\s(]*Customers.\[Full Name\] = 'Smith'", sql)
+    End Sub
+
+    <Fact>
+    Public Sub TemplatesFillEveryTokenAndList()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim schema As cSchema = NewSampleSchema()
+        Assert.Matches("`Full Name` BETWEEN 'a'\s+AND 'm'", NewSampleQuery(schema, "between", "a", "m").SQL())
+        Assert.Matches("`Full Name` LIKE '%mit%'", NewSampleQuery(schema, "contains", "mit").SQL())
+        Assert.Matches("`Full Name` IN\s+\(\s*'a', 'b'\s*\)", NewSampleQuery(schema, "in list", "a", "b").SQL())
+        Assert.Matches("`Full Name` IS NULL", NewSampleQuery(schema, "Is null").SQL())
+    End Sub
+
+    <Fact>
+    Public Sub SchemaAndQuerySavedAndLoadedGiveTheSameSQL()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim schema As cSchema = NewSampleSchema()
+        Dim query As cQuery = NewSampleQuery(schema, "equals", "Smith")
+        Dim expected As String = query.SQL()
+        schema.SchemaToXMLFile("Sample.xds", dir)
+        query.SaveQueryDefinition("Sample.xdq", dir)
+
+        Dim loadedSchema As New cSchema("Sample.xds", dir)
+        Dim loaded As New cQuery(loadedSchema)
+        loaded.LoadQueryDefinition("Sample.xdq", dir)
+
+        Assert.Equal(expected, loaded.SQL())
+    End Sub
+
+    <Fact>
+    Public Sub CriterionWithoutValueIsReportedInsteadOfSQL()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim query As cQuery = NewSampleQuery(NewSampleSchema(), "equals")
+        Dim reported As QueryInvalidDefinitionEventArgs = Nothing
+        AddHandler query.QueryInvalidDefinition, Sub(q As cQuery, ByRef e As QueryInvalidDefinitionEventArgs) reported = e
+
+        Assert.Equal(String.Empty, query.SQL())
+        Assert.NotNull(reported)
+        Assert.Contains("value", reported.ToString())
+    End Sub
+
+End Class
