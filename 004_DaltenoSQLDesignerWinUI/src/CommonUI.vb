@@ -61,7 +61,7 @@ Public Class CommonUI
         Public Sub New(element As cSchemaElement)
             MyBase.New()
             Me.Text = element.ToString
-            If element.SchemaElementType = SchemaElementTypes.Column Then
+            If element.SchemaElementType = SchemaElementTypes.FieldElement Then
                 ' For columns only the text after the last "|" is shown; Substring keeps the bar
                 ' and TrimStart drops it, so "a|b|c" becomes "c". The text is set only here, so
                 ' assigning Element later leaves it unchanged.
@@ -244,7 +244,7 @@ Public Class CommonUI
                     Me.Text = "Ascending"
                 Case sortDirections.Descending
                     Me.Text = "Descending"
-                Case sortDirections.NotSorted
+                Case sortDirections.None
                     Me.Text = "Not Sorted"
             End Select
         End Sub
@@ -295,13 +295,13 @@ Public Class CommonUI
             MyBase.New(text)
 
             With Me.MenuItems
-                .Add(New AggregateMenuItem("No Aggregation", AggregateFunctions.AggregateFunctions_None))
-                .Add(New AggregateMenuItem("Average", AggregateFunctions.AggregateFunctions_Average))
-                .Add(New AggregateMenuItem("Count", AggregateFunctions.AggregateFunctions_Count))
-                .Add(New AggregateMenuItem("Count Unique", AggregateFunctions.AggregateFunctions_Count_Unique))
-                .Add(New AggregateMenuItem("Max", AggregateFunctions.AggregateFunctions_Max))
-                .Add(New AggregateMenuItem("Min", AggregateFunctions.AggregateFunctions_Min))
-                .Add(New AggregateMenuItem("Sum", AggregateFunctions.AggregateFunctions_Sum))
+                .Add(New AggregateMenuItem("No Aggregation", AggregateFunctions.None))
+                .Add(New AggregateMenuItem("Average", AggregateFunctions.fnAvg))
+                .Add(New AggregateMenuItem("Count", AggregateFunctions.fnCount))
+                .Add(New AggregateMenuItem("Count Unique", AggregateFunctions.fnCountDistinct))
+                .Add(New AggregateMenuItem("Max", AggregateFunctions.fnMax))
+                .Add(New AggregateMenuItem("Min", AggregateFunctions.fnMin))
+                .Add(New AggregateMenuItem("Sum", AggregateFunctions.fnSum))
             End With
             _aggregationInvalidForRow = False
         End Sub
@@ -342,7 +342,7 @@ Public Class CommonUI
             Dim _menu As MenuItem
             For Each _menu In Me.MenuItems
                 If TypeOf _menu Is AggregateMenuItem Then
-                    If CType(_menu, AggregateMenuItem).AggregateFunction = AggregateFunctions.AggregateFunctions_None Then
+                    If CType(_menu, AggregateMenuItem).AggregateFunction = AggregateFunctions.None Then
                         _menu.Enabled = EnableNone
                     Else
                         Dim lVal As AggregateFunctions = CType(_menu, AggregateMenuItem).AggregateFunction
@@ -363,7 +363,7 @@ Public Class CommonUI
             Dim _menu As MenuItem
             For Each _menu In Me.MenuItems
                 If TypeOf _menu Is AggregateMenuItem Then
-                    If CType(_menu, AggregateMenuItem).AggregateFunction = AggregateFunctions.AggregateFunctions_None Then
+                    If CType(_menu, AggregateMenuItem).AggregateFunction = AggregateFunctions.None Then
                         _menu.Enabled = EnableNone
                     Else
                         _menu.Enabled = Not DisableAll

@@ -77,12 +77,12 @@ Public Class cSchemaPropertyBag
       .Add(New PropertySpec("FieldDataType", "Field Data Type", GetType(fieldDataTypes), FieldPropCat, "The Field's DataType. If the field is not used in a Condition, its datatype may not be specified.").AddAttributeRange(ReadOnlyAttribute.Yes))
       .Add(New PropertySpec("Expression", "Expression", GetType(String), FieldPropCat, "If the field's type is expression, this will be used to build the field value", "", GetType(DialogUITypeEditor), "").AddAttributeRange(New DialogUIEditorAttribute("Expression", GetType(fTextEdit))))
       .Add(New PropertySpec("ExpressionIsAggregate", "Expression Is Aggregate", GetType(AutoBoolean), FieldPropCat, "If the field's type is expression, sets if it contains an aggregation (eg count, min, max) and place any queries on the field in the having clause, auto (the default) will work it out automatically, true will force it on and false will force it off.", AutoBoolean.auto))
-      .Add(New PropertySpec("OptionValueSource", "Option Value Source", GetType(cValueData), FieldPropCat, "Defines the type of values that can be used to satisfy a queries' 'where' clause that uses this field.", ValueDataTypes.Custom, GetType(DialogUITypeEditor), String.Empty).AddAttributeRange(New DialogUIEditorAttribute("Option Value Source", GetType(fValueDataEditor))))
+      .Add(New PropertySpec("OptionValueSource", "Option Value Source", GetType(cValueData), FieldPropCat, "Defines the type of values that can be used to satisfy a queries' 'where' clause that uses this field.", ValueDataTypes.UserSupplied, GetType(DialogUITypeEditor), String.Empty).AddAttributeRange(New DialogUIEditorAttribute("Option Value Source", GetType(fValueDataEditor))))
       .Add(New PropertySpec("ComparisonTypes", "Comparison Types", GetType(CompositeStringProperty), FieldPropCat, "Defines the subset of Comparison types that you want to apply to this field.", "Standard", GetType(DialogUITypeEditor), String.Empty).AddAttributeRange(New DialogUIEditorAttribute("Comparison Types", GetType(fFieldComparisonsEditor))))
       .Add(New PropertySpec("UnicodeField", "Unicode Field", GetType(Boolean), FieldPropCat, "Is the field data in unicode.", False))
       .Add(New PropertySpec("AvailableInCriteria", "Available In Criteria", GetType(Boolean), FieldPropCat, "True if the field is to be available for inclusion in a AvailInCriteria."))
       .Add(New PropertySpec("AvailableInReturnset", "Available In Returnset", GetType(Boolean), FieldPropCat, "True if the field is to be available for inclusion in a returnset."))
-      .Add(New PropertySpec("EditorType", "Editor Type", GetType(cValueEditorData), FieldPropCat, "The type of editor to use for values in a criteria condition for the field.", ValueEditorTypes.Automatic, GetType(DialogUITypeEditor), String.Empty).AddAttributeRange(New DialogUIEditorAttribute("Value Editor Select", GetType(fValueEditorSelect))))
+      .Add(New PropertySpec("EditorType", "Editor Type", GetType(cValueEditorData), FieldPropCat, "The type of editor to use for values in a criteria condition for the field.", ValueEditorTypes.AutoSelect, GetType(DialogUITypeEditor), String.Empty).AddAttributeRange(New DialogUIEditorAttribute("Value Editor Select", GetType(fValueEditorSelect))))
       ' The field view also lists its table's settings. These specs keep TablePropCat, so
       ' PropsValue resolves them through the field's Table.
       .AddRange(_TableProps.Properties.ToArray)
@@ -138,7 +138,7 @@ Public Class cSchemaPropertyBag
               Else
                 ' The alias default follows the schema preference: the physical field name, or
                 ' the display name passed through SQLIfy.
-                If f.Table.Schema.AliasPreference = AliasDefaultPreferences.Physical Then
+                If f.Table.Schema.AliasPreference = AliasDefaultPreferences.NoAlias Then
                   e.Prop.DefaultValue = f.FieldName
                 Else
                   e.Prop.DefaultValue = cSchema.SQLIfy(f.DisplayName)

@@ -74,7 +74,7 @@ Public Class fComparisonType
             ' The index is cast to fieldDataTypes, so the six check boxes must stay in the enum's
             ' order for values 0 to 5.
             If clb_AppliesTo.GetItemChecked(c) <> ComparisonType.AppliesTo(CType(c, fieldDataTypes)) Then
-                clb_AppliesTo.SetItemChecked(c, ComparisonType.AppliesTo(CType(c, fieldDataTypes)) Or ComparisonType.AppliesTo(fieldDataTypes.sqlUnknown))
+                clb_AppliesTo.SetItemChecked(c, ComparisonType.AppliesTo(CType(c, fieldDataTypes)) Or ComparisonType.AppliesTo(fieldDataTypes.NotSpecified))
             End If
         Next
         clb_AppliesTo.Tag = Nothing

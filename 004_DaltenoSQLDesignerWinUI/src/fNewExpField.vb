@@ -125,9 +125,9 @@ Public Class fNewExpField
 		' An expression of only whitespace gives a standard field.
 		If txt_Expression.Text.Trim().Length > 0 Then
 			fld.CalcExpression = txt_Expression.Text
-			fld.FieldType = fieldTypes.CalculatedExpressionField
+			fld.FieldType = fieldTypes.ExpressionField
 		Else
-			fld.FieldType = fieldTypes.StandardField
+			fld.FieldType = fieldTypes.ValueField
 		End If
 
 		'Add it to the table's fields collection

@@ -75,7 +75,7 @@ Partial Class fRelationships
         Me.JoinPic.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.JoinPic.BackColor = System.Drawing.SystemColors.Control
         Me.JoinPic.EnableContextMenu = False
-        Me.JoinPic.JoinType = Dalteno.SQLDesigner.Engine.Common.joinType.notSet
+        Me.JoinPic.JoinType = Dalteno.SQLDesigner.Engine.Common.joinType.Inner
         Me.JoinPic.Location = New System.Drawing.Point(24, 136)
         Me.JoinPic.Name = "JoinPic"
         Me.JoinPic.Size = New System.Drawing.Size(16, 16)

@@ -35,7 +35,7 @@ Public Class fRelationships
 
                 Me.Setup()
 
-                Me.JoinPic.JoinType = Engine.Common.joinType.notSet
+                Me.JoinPic.JoinType = Engine.Common.joinType.Inner
             End If
         End If
     End Sub
@@ -50,7 +50,7 @@ Public Class fRelationships
 
             Me.Setup()
 
-            Me.JoinPic.JoinType = Engine.Common.joinType.notSet
+            Me.JoinPic.JoinType = Engine.Common.joinType.Inner
         End If
     End Sub
 
@@ -253,16 +253,16 @@ Public Class fRelationships
     Private Sub JoinTypeCheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chk_AllChild.CheckedChanged, chk_AllParent.CheckedChanged
 
         If Not Me.chk_AllParent.Checked AndAlso Not Me.chk_AllChild.Checked Then
-            Me.JoinPic.JoinType = Engine.Common.joinType.notSet
+            Me.JoinPic.JoinType = Engine.Common.joinType.Inner
         Else
             If Me.chk_AllParent.Checked AndAlso Not Me.chk_AllChild.Checked Then
-                Me.JoinPic.JoinType = Engine.Common.joinType.leftJoin
+                Me.JoinPic.JoinType = Engine.Common.joinType.LeftOuter
             Else
                 If Not Me.chk_AllParent.Checked AndAlso Me.chk_AllChild.Checked Then
-                    Me.JoinPic.JoinType = Engine.Common.joinType.rightJoin
+                    Me.JoinPic.JoinType = Engine.Common.joinType.RightOuter
                 Else
                     If Me.chk_AllParent.Checked AndAlso Me.chk_AllChild.Checked Then
-                        Me.JoinPic.JoinType = Engine.Common.joinType.fullJoin
+                        Me.JoinPic.JoinType = Engine.Common.joinType.FullOuter
                     Else
                         ' invalid state
                     End If
@@ -278,33 +278,33 @@ Public Class fRelationships
             ' not listed falls out of the Select without a Return and yields the enum's default
             ' value.
             Case "="
-                Return Engine.Common.joinOperatorTypes.NotSet
+                Return Engine.Common.joinOperatorTypes.[Equal]
             Case "<>"
-                Return Engine.Common.joinOperatorTypes.NotEqualTo
+                Return Engine.Common.joinOperatorTypes.NotEqual
             Case "<"
                 Return Engine.Common.joinOperatorTypes.LessThan
             Case "<="
-                Return Engine.Common.joinOperatorTypes.LessThanOrEqualTo
+                Return Engine.Common.joinOperatorTypes.LessThanOrEqual
             Case ">"
                 Return Engine.Common.joinOperatorTypes.GreaterThan
             Case ">="
-                Return Engine.Common.joinOperatorTypes.GreaterThanOrEqualTo
+                Return Engine.Common.joinOperatorTypes.GreaterThanOrEqual
         End Select
     End Function
 
     Private Function OperatorEnumToString(ByVal OperatorID As Dalteno.SQLDesigner.Engine.Common.joinOperatorTypes) As String
         Select Case OperatorID
-            Case Engine.Common.joinOperatorTypes.NotSet
+            Case Engine.Common.joinOperatorTypes.[Equal]
                 Return "="
-            Case Engine.Common.joinOperatorTypes.NotEqualTo
+            Case Engine.Common.joinOperatorTypes.NotEqual
                 Return "<>"
             Case Engine.Common.joinOperatorTypes.LessThan
                 Return "<"
-            Case Engine.Common.joinOperatorTypes.LessThanOrEqualTo
+            Case Engine.Common.joinOperatorTypes.LessThanOrEqual
                 Return "<="
             Case Engine.Common.joinOperatorTypes.GreaterThan
                 Return ">"
-            Case Engine.Common.joinOperatorTypes.GreaterThanOrEqualTo
+            Case Engine.Common.joinOperatorTypes.GreaterThanOrEqual
                 Return ">="
             Case Else
                 ' An unknown operator raises here. When loading from the constructor this is not

@@ -254,7 +254,7 @@ Public Class fSchema
               If sqlresult.TableResult IsNot Nothing Then
                 newTable = Me._schema.ImportTable(sqlresult.TableResult)
                 ' Set the table type to 'from sub query' as we are specifying the sub-query:
-                newTable.TableType = Engine.Common.tableTypes.fromSubQuery
+                newTable.TableType = Engine.Common.tableTypes.SQLDesignerQuery
                 ' The source holds the query's GUID, not SQL text, so the table stays tied to that
                 ' sub-query.
                 newTable.TableSourceSQL = sQID

@@ -27,8 +27,8 @@ Public Class fUserPrompt
             ' Each editor ends editing when its row is left and reports validation failures
             ' through a message box. These handlers are removed again in the Closing handler.
             For ctrlIndex = 0 To Editors.EditorControlCount - 1
-                With Editors.Item(ctrlIndex)
-                    .EndEditMode = EndEditModes.RowExit
+                With Editors.EditorControl(ctrlIndex)
+                    .EndEditMode = EndEditModes.OnValidating
                     AddHandler .ValidationError, AddressOf ValidationError
                 End With
             Next
@@ -88,7 +88,7 @@ Public Class fUserPrompt
                 If TypeOf Cntrl Is uPromptValueEntry Then
                     Dim cPrompt As uPromptValueEntry = Cntrl
                     For ctrlIndex = 0 To cPrompt.EditorControlCount - 1
-                        With cPrompt.Item(ctrlIndex)
+                        With cPrompt.EditorControl(ctrlIndex)
                             RemoveHandler .ValidationError, AddressOf ValidationError
                         End With
                     Next
@@ -121,7 +121,7 @@ Public Class fUserPrompt
                 ' walked recursively. Schema parameters are only taken from the top level.
                 If TypeOf Conditions.ChildCondition(Index) Is cCondition Then
                     Condition = DirectCast(Conditions.ChildCondition(Index), cCondition)
-                    If Condition.ValueSourceType = ValueSourceTypes.PromptedValue Then
+                    If Condition.ValueSourceType = ValueSourceTypes.UserPrompt Then
                         ' A prompted condition with no title gets a default label, and the default
                         ' is written back to the condition.
                         If Len(Condition.ValueSourceTitle) = 0 Then Condition.ValueSourceTitle = "Please enter:"
@@ -137,7 +137,7 @@ Public Class fUserPrompt
                 ' Every schema parameter is expected to be a cCondition. Nothing entries are
                 ' skipped.
                 Condition = DirectCast(SchemaParameters.ChildCondition(Index), cCondition)
-                If Condition IsNot Nothing AndAlso Condition.ValueSourceType = ValueSourceTypes.PromptedValue Then
+                If Condition IsNot Nothing AndAlso Condition.ValueSourceType = ValueSourceTypes.UserPrompt Then
                     If Len(Condition.ValueSourceTitle) = 0 Then Condition.ValueSourceTitle = "Please enter:"
                     CreatePrompt(Condition)
                 End If

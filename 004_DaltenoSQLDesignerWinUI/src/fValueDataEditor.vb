@@ -31,7 +31,7 @@ Public Class fValueDataEditor
 
             ' A system lookup list cannot take a user-supplied value, so the form falls back to a
             ' static list. Only the form's copy of the type changes until OK passes.
-            If _valueData.Field.ValueEditorData.ValueEditorType = ValueEditorTypes.SystemLookupList Then
+            If _valueData.Field.ValueEditorData.ValueEditorType = ValueEditorTypes.ComboEdit Then
                 rad_UserSupplied.Enabled = False
                 If _uiValueDatatype = ValueDataTypes.UserSupplied Then _uiValueDatatype = ValueDataTypes.StaticOptionList
             Else

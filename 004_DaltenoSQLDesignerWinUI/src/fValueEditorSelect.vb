@@ -1,5 +1,5 @@
 #Region "Imports statements"
-Imports CommonUI
+Imports Dalteno.SQLDesigner.WinUI.CommonUI
 Imports Dalteno.SQLDesigner.Engine.Schema
 Imports Dalteno.SQLDesigner.Engine.Common
 
@@ -27,11 +27,11 @@ Public Class fValueEditorSelect
 
         rad_Editor_Auto.Tag = ValueEditorTypes.AutoSelect
         rad_Editor_PlainText.Tag = ValueEditorTypes.PlainText
-        rad_Editor_Date.Tag = ValueEditorTypes.Date
-        rad_Editor_Time.Tag = ValueEditorTypes.Time
-        rad_Editor_DateTime.Tag = ValueEditorTypes.DateTime
-        rad_Editor_Combo.Tag = ValueEditorTypes.Combo
-        rad_Editor_Custom.Tag = ValueEditorTypes.Custom
+        rad_Editor_Date.Tag = ValueEditorTypes.DateEdit
+        rad_Editor_Time.Tag = ValueEditorTypes.TimeEdit
+        rad_Editor_DateTime.Tag = ValueEditorTypes.DateTimeEdit
+        rad_Editor_Combo.Tag = ValueEditorTypes.ComboEdit
+        rad_Editor_Custom.Tag = ValueEditorTypes.CustomEdit
 
     End Sub
 
@@ -70,15 +70,15 @@ Public Class fValueEditorSelect
                 rad_Editor_Auto.Checked = True
             Case ValueEditorTypes.PlainText
                 rad_Editor_PlainText.Checked = True
-            Case ValueEditorTypes.Date
+            Case ValueEditorTypes.DateEdit
                 rad_Editor_Date.Checked = True
-            Case ValueEditorTypes.Time
+            Case ValueEditorTypes.TimeEdit
                 rad_Editor_Time.Checked = True
-            Case ValueEditorTypes.DateTime
+            Case ValueEditorTypes.DateTimeEdit
                 rad_Editor_DateTime.Checked = True
-            Case ValueEditorTypes.Combo
+            Case ValueEditorTypes.ComboEdit
                 rad_Editor_Combo.Checked = True
-            Case ValueEditorTypes.Custom
+            Case ValueEditorTypes.CustomEdit
                 rad_Editor_Custom.Checked = True
         End Select
     End Sub
@@ -94,7 +94,7 @@ Public Class fValueEditorSelect
         If rad_Editor_Combo.Checked Then
             rad_SourcePredefined.Checked = True
         Else
-            rad_SourcePredefined.Checked = _editorData.Field.ValueData.ValueDataType <> ValueDataTypes.UserEntered
+            rad_SourcePredefined.Checked = _editorData.Field.ValueData.ValueDataType <> ValueDataTypes.UserSupplied
         End If
         ' Both source radios are disabled in the designer, so they only display the state set
         ' here.
@@ -174,8 +174,8 @@ Public Class fValueEditorSelect
         ' This reads _editorType, so callers set it before this call. Character counts, case
         ' conversion and regex apply only to PlainText, Custom and Combo. The >= and <= limits
         ' stay visible for every editor.
-        Dim val As Boolean = ((_editorType = ValueEditorTypes.PlainText) OrElse (_editorType = ValueEditorTypes.Custom)) OrElse _
-                             (_editorType = ValueEditorTypes.Combo)
+        Dim val As Boolean = ((_editorType = ValueEditorTypes.PlainText) OrElse (_editorType = ValueEditorTypes.CustomEdit)) OrElse _
+                             (_editorType = ValueEditorTypes.ComboEdit)
         ckb_Val_MaxChars.Visible = val
         ckb_Val_MinChars.Visible = val
         ckb_Val_ConvertTo.Visible = val
@@ -209,25 +209,25 @@ Public Class fValueEditorSelect
             Case ValueEditorTypes.PlainText
                 _editorType = ValueEditorTypes.PlainText
                 SetPropertyTabStates(False, True, True, True)
-            Case ValueEditorTypes.Date
-                _editorType = ValueEditorTypes.Date
+            Case ValueEditorTypes.DateEdit
+                _editorType = ValueEditorTypes.DateEdit
                 SetPropertyTabStates(False, False, True, True)
-            Case ValueEditorTypes.Time
-                _editorType = ValueEditorTypes.Time
+            Case ValueEditorTypes.TimeEdit
+                _editorType = ValueEditorTypes.TimeEdit
                 SetPropertyTabStates(False, False, True, True)
-            Case ValueEditorTypes.DateTime
-                _editorType = ValueEditorTypes.DateTime
+            Case ValueEditorTypes.DateTimeEdit
+                _editorType = ValueEditorTypes.DateTimeEdit
                 SetPropertyTabStates(False, False, True, True)
-            Case ValueEditorTypes.Combo
-                _editorType = ValueEditorTypes.Combo
+            Case ValueEditorTypes.ComboEdit
+                _editorType = ValueEditorTypes.ComboEdit
                 ' This changes the field's value data as soon as Combo is checked, not when
                 ' SaveProperties runs.
-                If _editorData.Field.ValueData.ValueDataType = ValueDataTypes.UserEntered Then
-                    _editorData.Field.ValueData.ValueDataType = ValueDataTypes.ForeignKey
+                If _editorData.Field.ValueData.ValueDataType = ValueDataTypes.UserSupplied Then
+                    _editorData.Field.ValueData.ValueDataType = ValueDataTypes.StaticOptionList
                 End If
                 SetPropertyTabStates(False, False, False, True)
-            Case ValueEditorTypes.Custom
-                _editorType = ValueEditorTypes.Custom
+            Case ValueEditorTypes.CustomEdit
+                _editorType = ValueEditorTypes.CustomEdit
                 SetPropertyTabStates(True, True, True, True, True)
         End Select
     End Sub
@@ -285,54 +285,54 @@ Public Class fValueEditorSelect
     'Saves current form content to the editordata.
     Public Sub SaveProperties()
         If ckb_Val_OnlyGT.Checked Then
-            _editorData.PropElement(cValueEditorData.PropElementType.Validation, "GTValue").PropValue = Trim(txt_Val_GTValue.Text)
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "GTValue").PropValue = Trim(txt_Val_GTValue.Text)
         Else
-            _editorData.PropElement(cValueEditorData.PropElementType.Validation, "GTValue").PropValue = String.Empty
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "GTValue").PropValue = String.Empty
         End If
         If ckb_Val_OnlyLT.Checked Then
-            _editorData.PropElement(cValueEditorData.PropElementType.Validation, "LTValue").PropValue = Trim(txt_Val_LTValue.Text)
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "LTValue").PropValue = Trim(txt_Val_LTValue.Text)
         Else
-            _editorData.PropElement(cValueEditorData.PropElementType.Validation, "LTValue").PropValue = String.Empty
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "LTValue").PropValue = String.Empty
         End If
         If ckb_Val_MinChars.Checked Then
             ' The "0" prefix turns an empty box into 0 and "12" into "012", which gives 12. Text
             ' such as "-5" becomes "0-5", and that or an overflow makes CInt throw, which
             ' btn_OK_Click catches.
-            _editorData.PropElement(cValueEditorData.PropElementType.Validation, "MinChars").PropValue = CStr(CInt("0" & txt_Val_MinCharsValue.Text))
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "MinChars").PropValue = CStr(CInt("0" & txt_Val_MinCharsValue.Text))
         Else
-            _editorData.PropElement(cValueEditorData.PropElementType.Validation, "MinChars").PropValue = String.Empty
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "MinChars").PropValue = String.Empty
         End If
         If ckb_Val_MaxChars.Checked Then
-            _editorData.PropElement(cValueEditorData.PropElementType.Validation, "MaxChars").PropValue = CStr(CInt("0" & txt_Val_MaxCharsValue.Text))
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "MaxChars").PropValue = CStr(CInt("0" & txt_Val_MaxCharsValue.Text))
         Else
-            _editorData.PropElement(cValueEditorData.PropElementType.Validation, "MaxChars").PropValue = String.Empty
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "MaxChars").PropValue = String.Empty
         End If
         If ckb_Val_ConvertTo.Checked Then
             If rad_Val_UpperCase.Checked Then
-                _editorData.PropElement(cValueEditorData.PropElementType.Validation, "Case").PropValue = "Upper"
+                _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Case").PropValue = "Upper"
             Else
-                _editorData.PropElement(cValueEditorData.PropElementType.Validation, "Case").PropValue = "Lower"
+                _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Case").PropValue = "Lower"
             End If
         End If
         If ckb_Val_Regex.Checked Then
             ' A negative index means the user typed a pattern. Otherwise the StringTriplet's Value
             ' is stored, not its display text.
             If cbo_Val_Regex.SelectedIndex < 0 Then
-                _editorData.PropElement(cValueEditorData.PropElementType.Validation, "Regex").PropValue = Trim(cbo_Val_Regex.Text)
+                _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Regex").PropValue = Trim(cbo_Val_Regex.Text)
             Else
-                _editorData.PropElement(cValueEditorData.PropElementType.Validation, "Regex").PropValue = CType(cbo_Val_Regex.SelectedItem, StringTriplet).Value
+                _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Regex").PropValue = CType(cbo_Val_Regex.SelectedItem, StringTriplet).Value
             End If
         Else
-            _editorData.PropElement(cValueEditorData.PropElementType.Validation, "Regex").PropValue = String.Empty
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Regex").PropValue = String.Empty
         End If
 
         'Retrieve the mask attribute
-        _editorData.PropElement(cValueEditorData.PropElementType.Mask, "").PropValue = Trim(txt_MaskMask.Text)
+        _editorData.PropElement(cValueEditorData.PropElementType.MaskProp, "").PropValue = Trim(txt_MaskMask.Text)
 
         'Retrieve the current field properties
-        _editorData.PropElement(cValueEditorData.PropElementType.Props, "Props").PropValue = Trim(txt_FieldProperties.Text)
-        _editorData.PropElement(cValueEditorData.PropElementType.Props, "ListControl").PropValue = Trim(cbo_FP_ListControlName.Text)
-        _editorData.PropElement(cValueEditorData.PropElementType.Props, "SingleControl").PropValue = Trim(cbo_FP_SingleControlName.Text)
+        _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "Props").PropValue = Trim(txt_FieldProperties.Text)
+        _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "ListControl").PropValue = Trim(cbo_FP_ListControlName.Text)
+        _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "SingleControl").PropValue = Trim(cbo_FP_SingleControlName.Text)
 
         ' Display texts are kept only for a boolean field edited with Auto Select. Any other
         ' combination clears both.
@@ -344,12 +344,12 @@ Public Class fValueEditorSelect
             ' This turns the defaults placed by GetProperties back into empty, so a stored empty
             ' value always stands for the default text.
             If txt_FalseDisp.Text = "False" Then txt_FalseDisp.Text = String.Empty
-            _editorData.PropElement(cValueEditorData.PropElementType.Props, "TrueDisp").PropValue = txt_TrueDisp.Text
-            _editorData.PropElement(cValueEditorData.PropElementType.Props, "FalseDisp").PropValue = txt_FalseDisp.Text
+            _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "TrueDisp").PropValue = txt_TrueDisp.Text
+            _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "FalseDisp").PropValue = txt_FalseDisp.Text
         Else
             'clear properties if the field is not Boolean AND editor not autoselect
-            _editorData.PropElement(cValueEditorData.PropElementType.Props, "TrueDisp").PropValue = ""
-            _editorData.PropElement(cValueEditorData.PropElementType.Props, "FalseDisp").PropValue = ""
+            _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "TrueDisp").PropValue = ""
+            _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "FalseDisp").PropValue = ""
         End If
 
         'Set the editor type
@@ -369,24 +369,24 @@ Public Class fValueEditorSelect
     ''' <remarks></remarks>
     Public Sub GetProperties()
         'Load validation
-        txt_Val_GTValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.Validation, "GTValue").PropValue
+        txt_Val_GTValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "GTValue").PropValue
         ' An empty stored value means the check is off. Setting Checked fires the shared
         ' CheckedChanged handler, which enables or disables the matching box.
         ckb_Val_OnlyGT.Checked = txt_Val_GTValue.Text.Length > 0
 
-        txt_Val_LTValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.Validation, "LTValue").PropValue
+        txt_Val_LTValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "LTValue").PropValue
         ckb_Val_OnlyLT.Checked = txt_Val_LTValue.Text.Length > 0
 
-        txt_Val_MinCharsValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.Validation, "MinChars").PropValue
+        txt_Val_MinCharsValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "MinChars").PropValue
         ckb_Val_MinChars.Checked = txt_Val_MinCharsValue.Text.Length > 0
 
-        txt_Val_MaxCharsValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.Validation, "MaxChars").PropValue
+        txt_Val_MaxCharsValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "MaxChars").PropValue
         ckb_Val_MaxChars.Checked = txt_Val_MaxCharsValue.Text.Length > 0
 
-        txt_Val_MaxCharsValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.Validation, "MaxChars").PropValue
+        txt_Val_MaxCharsValue.Text = _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "MaxChars").PropValue
         ckb_Val_MaxChars.Checked = txt_Val_MaxCharsValue.Text.Length > 0
 
-        Dim upperLower As String = _editorData.PropElement(cValueEditorData.PropElementType.Validation, "Case").PropValue
+        Dim upperLower As String = _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Case").PropValue
         If Len(upperLower) > 0 Then
             ckb_Val_ConvertTo.Checked = True
             ' Compared without regard to case. Any other non-empty value shows as Lower Case.
@@ -406,7 +406,7 @@ Public Class fValueEditorSelect
             LoadRegexCombo()
         End If
 
-        cbo_Val_Regex.Text = _editorData.PropElement(cValueEditorData.PropElementType.Validation, "Regex").PropValue
+        cbo_Val_Regex.Text = _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Regex").PropValue
         ' The combo's text is set before the match search, so a pattern that is not in the list
         ' still shows as typed.
         ckb_Val_Regex.Checked = cbo_Val_Regex.Text.Length > 0
@@ -422,10 +422,10 @@ Public Class fValueEditorSelect
         Next
 
         'Load Mask information
-        txt_MaskMask.Text = _editorData.PropElement(cValueEditorData.PropElementType.Mask, "").PropValue
+        txt_MaskMask.Text = _editorData.PropElement(cValueEditorData.PropElementType.MaskProp, "").PropValue
 
         'Load Field proerties
-        txt_FieldProperties.Text = _editorData.PropElement(cValueEditorData.PropElementType.Props, "Props").PropValue
+        txt_FieldProperties.Text = _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "Props").PropValue
 
         If (cSchema.AvailableListEditors Is Nothing OrElse _
             cSchema.AvailableListEditors.Length = 0) Then
@@ -447,19 +447,19 @@ Public Class fValueEditorSelect
             cbo_FP_SingleControlName.Items.AddRange(cSchema.AvailableSingleEditors)
         End If
 
-        cbo_FP_ListControlName.Text = _editorData.PropElement(cValueEditorData.PropElementType.Props, "ListControl").PropValue
-        cbo_FP_SingleControlName.Text = _editorData.PropElement(cValueEditorData.PropElementType.Props, "SingleControl").PropValue
+        cbo_FP_ListControlName.Text = _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "ListControl").PropValue
+        cbo_FP_SingleControlName.Text = _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "SingleControl").PropValue
         If (_editorData.Field.FieldDataType = fieldDataTypes.BooleanType) Then
             'Inject the boolean true/false values
-            If _editorData.PropElement(cValueEditorData.PropElementType.Props, "TrueDisp").PropValue = String.Empty Then
+            If _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "TrueDisp").PropValue = String.Empty Then
                 txt_TrueDisp.Text = "True"
             Else
-                txt_TrueDisp.Text = _editorData.PropElement(cValueEditorData.PropElementType.Props, "TrueDisp").PropValue
+                txt_TrueDisp.Text = _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "TrueDisp").PropValue
             End If
-            If _editorData.PropElement(cValueEditorData.PropElementType.Props, "FalseDisp").PropValue = String.Empty Then
+            If _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "FalseDisp").PropValue = String.Empty Then
                 txt_FalseDisp.Text = "False"
             Else
-                txt_FalseDisp.Text = _editorData.PropElement(cValueEditorData.PropElementType.Props, "FalseDisp").PropValue
+                txt_FalseDisp.Text = _editorData.PropElement(cValueEditorData.PropElementType.FieldProp, "FalseDisp").PropValue
             End If
         End If
         _editorData.ValueEditorType = _editorType

@@ -1,7 +1,7 @@
 Imports Dalteno.SQLDesigner.Engine.Common
 Imports Dalteno.SQLDesigner.Engine.Query
 Imports Dalteno.SQLDesigner.Engine.Schema
-Imports CommonUI
+Imports Dalteno.SQLDesigner.WinUI.CommonUI
 
 ''' <summary>
 ''' Dialog that edits the schema's value functions in place and writes them to the global settings
@@ -129,7 +129,7 @@ Public Class fValueFunctionEditor
             ' the specific flags say.
             If clb_AppliesToDataTypes.GetItemChecked(nCtr) <> ValueFunction.AppliesTo(nCtr) Then
                 'Note: all option will be checked if a specific type is checked
-                clb_AppliesToDataTypes.SetItemChecked(nCtr, ValueFunction.AppliesTo(nCtr) Or ValueFunction.AppliesTo(fieldDataTypes.AllDataTypes))
+                clb_AppliesToDataTypes.SetItemChecked(nCtr, ValueFunction.AppliesTo(nCtr) Or ValueFunction.AppliesTo(fieldDataTypes.NotSpecified))
             End If
         Next
 
@@ -221,7 +221,7 @@ Public Class fValueFunctionEditor
         For nCtr As Integer = 0 To 5
             'Note: all option will be checked if a specific type is checked
             ValueFunction.AppliesTo(nCtr) = clb_AppliesToDataTypes.GetItemChecked(nCtr) _
-                    Or clb_AppliesToDataTypes.GetItemChecked(fieldDataTypes.AllDataTypes)
+                    Or clb_AppliesToDataTypes.GetItemChecked(fieldDataTypes.NotSpecified)
         Next
 
         'set Value Scripts from grid

@@ -118,32 +118,32 @@ Public Class uCriteriaGroup
         If _DesignControl.ReadOnly Then Return
 
         If sender Is cm_GroupBehavior_All Then
-            _engineGroup.GroupBehavior = GroupConjunctionTypes.JoinAll
+            _engineGroup.GroupBehavior = GroupConjunctionTypes.AllConjunction
         ElseIf sender Is cm_GroupBehavior_Any Then
-            _engineGroup.GroupBehavior = GroupConjunctionTypes.JoinAny
+            _engineGroup.GroupBehavior = GroupConjunctionTypes.AnyConjunction
         ElseIf sender Is cm_GroupBehavior_NotAll Then
-            _engineGroup.GroupBehavior = GroupConjunctionTypes.notJoinAll
+            _engineGroup.GroupBehavior = GroupConjunctionTypes.NotAllConjunction
         ElseIf sender Is cm_GroupBehavior_NotAny Then
-            _engineGroup.GroupBehavior = GroupConjunctionTypes.NotJoinAny
+            _engineGroup.GroupBehavior = GroupConjunctionTypes.NotAnyConjunction
         End If
     End Sub
 
     Public WriteOnly Property GroupBehavior() As GroupConjunctionTypes Implements Common.IConditionGroup.GroupBehavior
         Set(ByVal Value As GroupConjunctionTypes)
             Select Case Value
-                Case GroupConjunctionTypes.JoinAll
+                Case GroupConjunctionTypes.AllConjunction
                     lnk_BannerText.Text = String.Format(BannerText, "all of the following")
                     ' LinkArea offsets depend on BannerText: "Choose records where " is 21
                     ' characters, so the link starts at 21. "all of the following" is 20 long, and
                     ' the "do not" forms are 27.
                     lnk_BannerText.LinkArea = New LinkArea(21, 20)
-                Case GroupConjunctionTypes.JoinAny
+                Case GroupConjunctionTypes.AnyConjunction
                     lnk_BannerText.Text = String.Format(BannerText, "any of the following")
                     lnk_BannerText.LinkArea = New LinkArea(21, 20)
-                Case GroupConjunctionTypes.notJoinAll
+                Case GroupConjunctionTypes.NotAllConjunction
                     lnk_BannerText.Text = String.Format(BannerText, "all of the following do not")
                     lnk_BannerText.LinkArea = New LinkArea(21, 27)
-                Case GroupConjunctionTypes.NotJoinAny
+                Case GroupConjunctionTypes.NotAnyConjunction
                     lnk_BannerText.Text = String.Format(BannerText, "any of the following do not")
                     lnk_BannerText.LinkArea = New LinkArea(21, 27)
             End Select
@@ -152,7 +152,7 @@ Public Class uCriteriaGroup
         End Set
     End Property
 
-    Protected Friend Sub RefreshRowLabels() Implements Common.IConditionGroup.RefreshRowLabels
+    Protected Friend Sub RefreshRowLabels()
         Dim i As Integer
 
         If Rows.Count > 0 Then
@@ -163,7 +163,7 @@ Public Class uCriteriaGroup
             End If
             For i = 1 To Rows.Count - 1
                 If TypeOf Rows(i) Is uCriteriaRow Then
-                    DirectCast(Rows(i), uCriteriaRow).ConjunctionLabel = _engineGroup.BehaviorName
+                    DirectCast(Rows(i), uCriteriaRow).ConjunctionLabel = _engineGroup.DisplayName
                 End If
             Next
         End If

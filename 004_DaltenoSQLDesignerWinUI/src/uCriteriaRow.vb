@@ -42,7 +42,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
 
         ' Join conditions show only the field. LinkArea is a structure, so Nothing gives an empty
         ' link area and the field text is not clickable.
-        If engine.MyParent.Mode = ConditionsModes.Join Then
+        If engine.Parent.Mode = ConditionsModes.Join Then
             pnlCommand.Visible = False
             lnk_Operator.Visible = False
             lnk_Field.LinkArea = Nothing
@@ -60,7 +60,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
 
             ' Remove From Group only makes sense inside a nested group, since the condition moves
             ' to the parent's parent.
-            If Me.Engine.MyParent.Parent Is Nothing Then
+            If Me.Engine.Parent.Parent Is Nothing Then
                 mnuRowItem_Remove.Visible = False
             Else
                 mnuRowItem_Remove.Visible = True
@@ -107,7 +107,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
     ''' Rebuilds all value labels. Each added label is brought to front so that, docked left, it
     ''' lands after the ones already placed and the parts read left to right in template order.
     ''' </summary>
-    Public Sub PlaceConditionValues()
+    Public Sub PlaceConditionValues() Implements IConditionObject.PlaceConditionValues
         Dim fmt As String
         Dim link As LinkLabel
         Dim singleItem As Boolean = False
@@ -118,7 +118,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
 
         If Not Me.Engine.ComparisonType Is Nothing Then
             Select Case Me.Engine.ValueSourceType
-                Case ValueSourceTypes.Constant
+                Case ValueSourceTypes.QueryEditor
                     fmt = Me.Engine.ComparisonType.DisplayTemplate
                     ' GetNextConditionValuePart shortens fmt on each call, so the loop ends once
                     ' the template is consumed.
@@ -128,7 +128,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
                         link.BringToFront()
                     Loop
 
-                Case ValueSourceTypes.Prompt
+                Case ValueSourceTypes.UserPrompt
                     ' A prompt shows a single link, either the list link or value 1, whatever the
                     ' template holds.
                     If Me.Engine.ComparisonType.IsList Then
@@ -141,7 +141,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
                     Me.pnlRow.Controls.Add(link)
                     link.BringToFront()
 
-                Case ValueSourceTypes.UserDefined
+                Case ValueSourceTypes.FunctionResult
                     ' Without a value provider no value labels are shown, only the conjunction
                     ' label.
                     If Not Me.Engine.ValueProvider Is Nothing Then
@@ -153,7 +153,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
                         Loop
                     End If
 
-                Case ValueSourceTypes.Field
+                Case ValueSourceTypes.FieldValue
                     fmt = "@1"
                     link = GetNextConditionValuePart(fmt)
                     Me.pnlRow.Controls.Add(link)
@@ -254,7 +254,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
         Select Case Part
             Case CommonUI.ValueTemplatePart.ValueList
                 Link.Name = "lnk_Value_List"
-                If Me.Engine.ValueSourceType = ValueSourceTypes.Constant Then
+                If Me.Engine.ValueSourceType = ValueSourceTypes.QueryEditor Then
                     If Me.Engine.ConditionValues Is Nothing OrElse Me.Engine.ConditionValues.Length = 0 Then
                         Link.Text = "<Enter List> "
                     Else
@@ -262,14 +262,14 @@ Imports Dalteno.SQLDesigner.Engine.Schema
                     End If
                 Else
                     Select Case Condition.ValueSourceType
-                        Case ValueSourceTypes.Constant
+                        Case ValueSourceTypes.QueryEditor
                             ' template specifies constant value - return value from engine
                             Link.Text = Me.Engine.DisplayConditionValue(Index - 1).Trim()
-                        Case ValueSourceTypes.Prompt
+                        Case ValueSourceTypes.UserPrompt
                             Link.Text = "Prompt: " & Me.Engine.ValueSourceTitle
-                        Case ValueSourceTypes.Field
-                            Link.Text = "Field: " & Me.Engine.MyParent.Query.Schema.FindFieldByName(Me.Engine.ValueSourceTitle).DisplayName
-                        Case ValueSourceTypes.UserDefined
+                        Case ValueSourceTypes.FieldValue
+                            Link.Text = "Field: " & Me.Engine.Parent.Query.Schema.FindFieldByName(Me.Engine.ValueSourceTitle).DisplayName
+                        Case ValueSourceTypes.FunctionResult
                             If Not _engine.ValueProvider Is Nothing Then
                                 Link.Text = _engine.ValueProvider.GetDisplayText(_engine.ConditionValue(Index))
                             End If
@@ -284,14 +284,14 @@ Imports Dalteno.SQLDesigner.Engine.Schema
 
             Case CommonUI.ValueTemplatePart.ValueItem
                 Select Case Condition.ValueSourceType
-                    Case ValueSourceTypes.Constant
+                    Case ValueSourceTypes.QueryEditor
                         ' template specifies constant value - return value from engine
                         Link.Text = Me.Engine.DisplayConditionValue(Index - 1)?.Trim()
-                    Case ValueSourceTypes.Prompt
+                    Case ValueSourceTypes.UserPrompt
                         Link.Text = "Prompt: " & Me.Engine.ValueSourceTitle
-                    Case ValueSourceTypes.Field
-                        Link.Text = "Field: " & Me.Engine.MyParent.Query.Schema.FindFieldByName(Me.Engine.ValueSourceTitle)?.DisplayName
-                    Case ValueSourceTypes.UserDefined
+                    Case ValueSourceTypes.FieldValue
+                        Link.Text = "Field: " & Me.Engine.Parent.Query.Schema.FindFieldByName(Me.Engine.ValueSourceTitle)?.DisplayName
+                    Case ValueSourceTypes.FunctionResult
                         If Not Me.Engine.ValueProvider Is Nothing Then
                             Link.Text = Me.Engine.ValueProvider.GetDisplayText(Me.Engine.ConditionValue(Index - 1))
                         End If
@@ -359,7 +359,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
     ''' Index -1 refreshes every value label. intCurrentIndex then counts the value labels met, so
     ''' the nth one shows value n-1. Any other index refreshes only the label with that Tag.
     ''' </summary>
-    Public Sub RefreshValueLinkLabel(ByVal index As Integer)
+    Public Sub RefreshValueLinkLabel(ByVal index As Integer) Implements IConditionObject.RefreshValueLinkLabel
         Dim intCurrentIndex As Integer
 
         If index = -1 Then
@@ -376,7 +376,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
 
             If intPart = -1 Then
                 ' Show the String Value if the ValueList has 1 value
-                If Me.Engine.ValueSourceType = ValueSourceTypes.Constant Then
+                If Me.Engine.ValueSourceType = ValueSourceTypes.QueryEditor Then
                     If Me.Engine.ConditionValues Is Nothing OrElse Me.Engine.ConditionValues.Length = 0 Then
                         Link.Text = "<Enter List> "
                     Else
@@ -392,7 +392,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
             Else
                 If Not Link.Tag Is Nothing AndAlso (Not TypeOf Link.Tag Is Integer Or CInt(Link.Tag) <> -2) Then
                     ' Only show the 0 index of the value if the first Value is a Predefined TextChoices
-                    If Me.Engine.ValueSourceType = ValueSourceTypes.Prompt AndAlso intCurrentIndex > 0 Then
+                    If Me.Engine.ValueSourceType = ValueSourceTypes.UserPrompt AndAlso intCurrentIndex > 0 Then
                         Link.Visible = False
                     Else
                         If Not Link.Tag Is Nothing AndAlso (index = -1 OrElse CInt(Link.Tag) = index) Then
@@ -414,7 +414,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
         Next
     End Sub
 
-    Public Sub RefreshValueLinkLabels()
+    Public Sub RefreshValueLinkLabels() Implements IConditionObject.RefreshValueLinkLabels
 
         Me.RefreshValueLinkLabel(-1)
 
@@ -479,7 +479,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
 
         If Not Me.DesignControl.ReadOnly Then
             Me.DesignControl.cm_Fields.Owner = Me
-            Me.DesignControl.RebuildFieldsMenu(PanelModes.Design)
+            Me.DesignControl.RebuildFieldsMenu(PanelModes.Criteria)
 
             If lnk_Field.ClientRectangle.Contains(lnk_Field.PointToClient(Control.MousePosition)) Then
                 DesignControl.cm_Fields.Show(Me.lnk_Field, Me.lnk_Field.PointToClient(Cursor.Position))
@@ -532,7 +532,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
     End Sub
     Private Sub mnuRowItem_Remove_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuRowItem_Remove.Click
         ' Here "Engine" is the parent group, not this row's condition.
-        Dim Engine As cConditionGroup = Me.Engine.MyParent
+        Dim Engine As cConditionGroup = Me.Engine.Parent
 
         If Not Engine.Parent Is Nothing Then
             ' The condition leaves its group before it is added to the enclosing group, so it
@@ -544,7 +544,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
 
 #Region "Condition Display"
 
-    Public ReadOnly Property Engine() As cCondition Implements IConditionObject.Engine
+    Public ReadOnly Property Engine() As cCondition
         Get
             Return Me._engine
         End Get
@@ -592,7 +592,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
 #End Region
 
     Private Sub mnuRowItem_DeleteRow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuRowItem_DeleteRow.Click
-        Dim G As uGroupBase = CType(Me.Engine.MyParent.UIObject, uGroupBase)
+        Dim G As uGroupBase = CType(Me.Engine.Parent.UIObject, uGroupBase)
         Dim I As Integer
         Dim C As Control = Nothing
 
@@ -609,7 +609,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
             C = G.Rows.Item(I)
         End If
 
-        Me.Engine.MyParent.DeleteCondition(Me.Engine)
+        Me.Engine.Parent.DeleteCondition(Me.Engine)
 
         If TypeOf C Is uRowBase Then
             CType(C, uRowBase).Selected = True

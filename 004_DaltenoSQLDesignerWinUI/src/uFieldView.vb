@@ -42,7 +42,7 @@ Partial Public Class uFieldView
             Else
                 Dim element As cSchemaElement = CType(node.Tag, cSchemaElement)
                 If element IsNot Nothing Then
-                    If element.SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+                    If element.SchemaElementType = SchemaElementTypes.TableElement Then
                         If _fieldViewCategory = FieldViewCategories.TableMode Then
                             _schemaPropertyBag.ActiveEngineObject = CType(node.Tag, cSchemaElement).TableObject
                         Else
@@ -97,17 +97,17 @@ Partial Public Class uFieldView
     Private Sub CreateList()
         Dim elementContext As SelectElementContexts
         ' Each shown filter adds its flag, so with all three off the context is 0.
-        If _showCriteriaFields Then elementContext = elementContext Or SelectElementContexts.XML_SCHEMA_REF_SELECTBY
-        If _showReturnFields Then elementContext = elementContext Or SelectElementContexts.XML_SCHEMA_REF_RETURN
-        If _showOtherFields Then elementContext = elementContext Or SelectElementContexts.XML_SCHEMA_REF_OTHER
+        If _showCriteriaFields Then elementContext = elementContext Or SelectElementContexts.SelectForCriteria
+        If _showReturnFields Then elementContext = elementContext Or SelectElementContexts.SelectForReturnfields
+        If _showOtherFields Then elementContext = elementContext Or SelectElementContexts.SelectOther
         Dim mode As SchemaPresentationModes
         ' Group mode always uses the native presentation. Table mode uses it when the schema is in
         ' designer mode and otherwise keeps the schema's own mode.
-        If Schema.SchemaPresentationMode = SchemaPresentationModes.SCHEMA_PRESENTATIONMODE_DESIGNER AndAlso _fieldViewCategory = FieldViewCategories.TableMode Then
-            mode = SchemaPresentationModes.SCHEMA_PRESENTATIONMODE_NATIVE
+        If Schema.SchemaPresentationMode = SchemaPresentationModes.GroupedElements AndAlso _fieldViewCategory = FieldViewCategories.TableMode Then
+            mode = SchemaPresentationModes.FlatListElements
         Else
             If _fieldViewCategory = FieldViewCategories.GroupMode Then
-                mode = SchemaPresentationModes.SCHEMA_PRESENTATIONMODE_NATIVE
+                mode = SchemaPresentationModes.FlatListElements
             Else
                 mode = _schema.SchemaPresentationMode
             End If
@@ -152,7 +152,7 @@ Partial Public Class uFieldView
     ''' </summary>
     Private Sub AddNode(ByVal element As cSchemaElement, ByVal parent As System.Windows.Forms.TreeNode)
         Dim node As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode
-        If element.SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+        If element.SchemaElementType = SchemaElementTypes.TableElement Then
             If _useDisplayName Then
                 node.Text = element.TableObject.DisplayName
             Else
@@ -192,7 +192,7 @@ Partial Public Class uFieldView
     Private Sub AddNodeGroupMode(ByVal element As cSchemaElement, ByVal parent As System.Windows.Forms.TreeNode)
         Dim node As System.Windows.Forms.TreeNode = New System.Windows.Forms.TreeNode
 
-        If element.SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+        If element.SchemaElementType = SchemaElementTypes.TableElement Then
             If _useDisplayName Then
                 node.Text = element.TableObject.DisplayName
             Else
@@ -221,10 +221,10 @@ Partial Public Class uFieldView
             End If
         End If
 
-        If element.SchemaElementType <> SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+        If element.SchemaElementType <> SchemaElementTypes.TableElement Then
             node.Tag = element
         End If
-        If element.SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_FIELD Then
+        If element.SchemaElementType = SchemaElementTypes.FieldElement Then
             ' A DisplayOrder of -1 means the field has no saved position, so it is appended.
             If Field(node).DisplayOrder = -1 Then
                 If Not parent Is Nothing Then
@@ -241,7 +241,7 @@ Partial Public Class uFieldView
             End If
         End If
 
-        If element.SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+        If element.SchemaElementType = SchemaElementTypes.TableElement Then
             ' Because the table node is untagged and already at the root when its fields are
             ' placed, a group path segment equal to its text (ignoring case) resolves to this
             ' node.
@@ -253,7 +253,7 @@ Partial Public Class uFieldView
         Next
 
         ' A table whose fields all went to groups or to the root is removed again.
-        If element.SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+        If element.SchemaElementType = SchemaElementTypes.TableElement Then
             If node.Nodes.Count = 0 Then
                 tvw_Fields.Nodes.Remove(node)
                 Exit Sub
@@ -268,7 +268,7 @@ Partial Public Class uFieldView
     ''' </summary>
     Private Sub SetGroupPaths(ByVal node As System.Windows.Forms.TreeNode)
         If TypeOf node.Tag Is cSchemaElement Then
-            If CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_FIELD Then
+            If CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.FieldElement Then
                 If node.Parent Is Nothing Then
                     CType(node.Tag, cSchemaElement).FieldObject.DisplayGroupName = "|"
                 Else
@@ -398,7 +398,7 @@ Partial Public Class uFieldView
             For j = 0 To UBound(nodeArray)
                 ' FindNodeByName ignores case and also searches below nodes whose name differs, so
                 ' a segment can resolve to a deeper node of the same name.
-                rtNode = FindNodeByName(nodeArray(j), currentCollection, SchemaElementTypes.SCHEMA_ELEMENT_TABLE)
+                rtNode = FindNodeByName(nodeArray(j), currentCollection, SchemaElementTypes.TableElement)
                 If rtNode Is Nothing Then
                     rtNode = New System.Windows.Forms.TreeNode(nodeArray(j))
                     If index > -1 Then
@@ -423,7 +423,7 @@ Partial Public Class uFieldView
     ''' </summary>
     Private Function GetNodeName(ByVal node As System.Windows.Forms.TreeNode) As String
         If TypeOf node.Tag Is cSchemaElement Then
-            If CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+            If CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.TableElement Then
                 Return CType(node.Tag, cSchemaElement).TableObject.AliasName
             Else
                 Return CType(node.Tag, cSchemaElement).FieldObject.FieldName
@@ -448,7 +448,7 @@ Partial Public Class uFieldView
                         Return selectednode
                     End If
                 Else
-                    If selectednode.Tag Is Nothing AndAlso NodeType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+                    If selectednode.Tag Is Nothing AndAlso NodeType = SchemaElementTypes.TableElement Then
                         Return selectednode
                     End If
                 End If
@@ -471,7 +471,7 @@ Partial Public Class uFieldView
     Private Function IsNodeFolder(ByVal node As System.Windows.Forms.TreeNode) As Boolean
         If Not node Is Nothing Then
             If node.Tag Is Nothing OrElse _
-                (TypeOf node.Tag Is cSchemaElement AndAlso CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE) Then
+                (TypeOf node.Tag Is cSchemaElement AndAlso CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.TableElement) Then
                 Return True
             Else
                 Return False
@@ -498,7 +498,7 @@ Partial Public Class uFieldView
 
     Private Function IsNodeField(ByVal node As System.Windows.Forms.TreeNode) As Boolean
         If Not node Is Nothing Then
-            If TypeOf node.Tag Is cSchemaElement AndAlso CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_FIELD Then
+            If TypeOf node.Tag Is cSchemaElement AndAlso CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.FieldElement Then
                 Return True
             Else
                 Return False
@@ -510,7 +510,7 @@ Partial Public Class uFieldView
 
     Private Function IsNodeTable(ByVal node As System.Windows.Forms.TreeNode) As Boolean
         If Not node Is Nothing Then
-            If TypeOf node.Tag Is cSchemaElement AndAlso CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+            If TypeOf node.Tag Is cSchemaElement AndAlso CType(node.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.TableElement Then
                 Return True
             Else
                 Return False
@@ -567,7 +567,7 @@ Partial Public Class uFieldView
             e.CancelEdit = True
             If TypeOf e.Node.Tag Is cSchemaElement Then
                 With CType(e.Node.Tag, cSchemaElement)
-                    If .SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+                    If .SchemaElementType = SchemaElementTypes.TableElement Then
                         e.Node.Text = .TableObject.AliasName
                     Else
                         e.Node.Text = .FieldObject.FieldName
@@ -581,7 +581,7 @@ Partial Public Class uFieldView
         If Not e.CancelEdit Then
             If TypeOf e.Node.Tag Is cSchemaElement Then
                 With CType(e.Node.Tag, cSchemaElement)
-                    If .SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+                    If .SchemaElementType = SchemaElementTypes.TableElement Then
                         .TableObject.DisplayName = e.Label
                     Else
                         .FieldObject.DisplayName = e.Label
@@ -707,7 +707,7 @@ Partial Public Class uFieldView
                                 ' AndAlso binds tighter than OrElse. The node goes into a group or
                                 ' table either when the into arrow was shown, or when it was a
                                 ' plain drop with no modifier key and no positional mode.
-                                If IsNodeFolder(dropNode) AndAlso (_insertinto OrElse Not ctrl_down AndAlso Not _insertmode AndAlso (element Is Nothing OrElse element.SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE)) Then
+                                If IsNodeFolder(dropNode) AndAlso (_insertinto OrElse Not ctrl_down AndAlso Not _insertmode AndAlso (element Is Nothing OrElse element.SchemaElementType = SchemaElementTypes.TableElement)) Then
                                     targetCollection = dropNode.Nodes
                                 Else
                                     ' Otherwise the drop is beside the target, so the target's
@@ -1265,7 +1265,7 @@ Partial Public Class uFieldView
         If tvw_Fields.SelectedNode Is Nothing Then
             tvw_Fields.Nodes.Add(newNode)
         Else
-            If (TypeOf tvw_Fields.SelectedNode.Tag Is cSchemaElement) AndAlso (CType(tvw_Fields.SelectedNode.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_FIELD) Then
+            If (TypeOf tvw_Fields.SelectedNode.Tag Is cSchemaElement) AndAlso (CType(tvw_Fields.SelectedNode.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.FieldElement) Then
                 If tvw_Fields.SelectedNode.Parent Is Nothing Then
                     tvw_Fields.Nodes.Add(newNode)
                 Else
@@ -1286,7 +1286,7 @@ Partial Public Class uFieldView
         Dim tbl As cTable = Nothing
         If Not tvw_Fields.SelectedNode Is Nothing Then
             If Not CType(tvw_Fields.SelectedNode.Tag, cSchemaElement) Is Nothing Then
-                If CType(tvw_Fields.SelectedNode.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.SCHEMA_ELEMENT_TABLE Then
+                If CType(tvw_Fields.SelectedNode.Tag, cSchemaElement).SchemaElementType = SchemaElementTypes.TableElement Then
                     tbl = CType(tvw_Fields.SelectedNode.Tag, cSchemaElement).TableObject
                 End If
             End If

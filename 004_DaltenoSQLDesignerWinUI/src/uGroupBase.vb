@@ -65,7 +65,7 @@ Public Class uGroupBase
 #End Region
 
 
-    Public Sub DoResize() Implements Engine.Common.IUIObject.DoResize
+    Public Sub DoResize() Implements Engine.Common.IUIGroup.DoResize
         ' Match Height to ChildHeight
         Me.Height = Me._engine.ChildHeight() + 20 ' 8 + 8 + 3 + 1
         ' ChildHeight 0 gives exactly 20, so an empty group gets a minimum of 38 (28 + 10),
@@ -87,8 +87,7 @@ Public Class uGroupBase
 
     <System.ComponentModel.Browsable(False)> _
     Public ReadOnly _
-       Property RowsContainer() As System.Windows.Forms.Panel _
-       Implements Engine.Common.IUIGroup.RowsContainer
+       Property RowsContainer() As System.Windows.Forms.Panel
         Get
             Return Me.pnlRowContainer
         End Get
@@ -105,8 +104,7 @@ Public Class uGroupBase
 
     <System.ComponentModel.Browsable(False)> _
     Public ReadOnly _
-       Property Rows() As System.Windows.Forms.Control.ControlCollection _
-       Implements Engine.Common.IUIGroup.Rows
+       Property Rows() As System.Windows.Forms.Control.ControlCollection
         Get
             Return Me.pnlRowContainer.Controls
         End Get
@@ -114,7 +112,7 @@ Public Class uGroupBase
 
     Public _
        Property BackColorIndex() As Engine.Common.ColorIndex _
-       Implements Engine.Common.IUIGroup.BackColorIndex
+       Implements Engine.Common.IUIObject.BackColorIndex
         Get
             Return Me._backcolorindex
         End Get
@@ -128,11 +126,11 @@ Public Class uGroupBase
             Me._backcolorindex = Value
 
             Select Case Value
-                Case Engine.Common.ColorIndex.Color1
+                Case Engine.Common.ColorIndex.One
                     Me.BackColor = Me._DesignControl.GroupColor1
-                Case Engine.Common.ColorIndex.Color2
+                Case Engine.Common.ColorIndex.Two
                     Me.BackColor = Me._DesignControl.GroupColor2
-                Case Engine.Common.ColorIndex.Color3
+                Case Engine.Common.ColorIndex.Three
                     Me.BackColor = Me._DesignControl.GroupColor3
             End Select
 
@@ -149,7 +147,7 @@ Public Class uGroupBase
         End Set
     End Property
 
-    Public Shadows Property Height() As Int32 Implements Engine.Common.IUIGroup.Height
+    Public Shadows Property Height() As Int32 Implements Engine.Common.IUIObject.Height
         Get
             Return MyBase.Height()
         End Get
@@ -161,7 +159,7 @@ Public Class uGroupBase
     ''' <summary>
     ''' Always reports valid, and the setter ignores its value.
     ''' </summary>
-    Public Property ShowAsInvalid() As Boolean Implements Engine.Common.IUIGroup.ShowAsInvalid
+    Public Property ShowAsInvalid() As Boolean Implements Engine.Common.IUIObject.ShowAsInvalid
         Get
             Return False
         End Get

@@ -59,13 +59,13 @@ Imports Dalteno.SQLDesigner.Engine.Schema
         ' and 2 depending on which side the parent is drawn.
         If JoinType = joinType.INNER Then
             ' Do Nothing
-        ElseIf JoinType = joinType.LEFT Then
+        ElseIf JoinType = joinType.LeftOuter Then
             If _IsLeftOfChild = True Then
                 pic_Join.Image = iml_JoinImages.Images(1)
             Else
                 pic_Join.Image = iml_JoinImages.Images(2)
             End If
-        ElseIf JoinType = joinType.RIGHT Then
+        ElseIf JoinType = joinType.RightOuter Then
             ' Mirror the left join image
             If _IsLeftOfChild = True Then
                 pic_Join.Image = iml_JoinImages.Images(2)
@@ -176,7 +176,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
         Me.Visible = True
     End Sub
 
-    Public Sub CloseUI()
+    Public Sub CloseUI() Implements IRelationObject.CloseUI
         ' This only detaches the relation's back-reference and removes the control. Close instead
         ' drops this control's own references.
         _relation.RelationUI = Nothing
@@ -186,7 +186,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
         End If
     End Sub
 
-    Public Sub Close() Implements Engine.Common.ISchemaObject.Close
+    Public Sub Close() Implements IRelationObject.Close
         _relation = Nothing
         _parentTable = Nothing
         _childTable = Nothing
@@ -196,7 +196,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
         End If
     End Sub
 
-    Public ReadOnly Property Relation() As cRelation Implements IRelationObject.Relation
+    Public ReadOnly Property Relation() As cRelation
         Get
             Return _relation
         End Get
@@ -243,7 +243,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
         End Set
     End Property
 
-    Public Property JoinType() As joinType
+    Public Property JoinType() As joinType Implements IRelationObject.JoinType
         Get
             Return _JoinType
         End Get
@@ -255,19 +255,19 @@ Imports Dalteno.SQLDesigner.Engine.Schema
                     mnu_SelectLeft.Checked = False
                     mnu_SelectRight.Checked = False
 
-                Case joinType.LEFT
+                Case joinType.LeftOuter
                     pic_Join.Image = iml_JoinImages.Images(1)
 
                     mnu_SelectLeft.Checked = True
                     mnu_SelectRight.Checked = False
 
-                Case joinType.RIGHT
+                Case joinType.RightOuter
                     pic_Join.Image = iml_JoinImages.Images(2)
 
                     mnu_SelectLeft.Checked = False
                     mnu_SelectRight.Checked = True
 
-                Case joinType.FULL
+                Case joinType.FullOuter
                     pic_Join.Image = iml_JoinImages.Images(3)
 
                     mnu_SelectLeft.Checked = True

@@ -69,17 +69,17 @@ Public Class uPropertyWindow
     End Sub
 
 
-    <System.ComponentModel.Browsable(False)> Public Property SchemaPropertyBag() As Dalteno.SQLDesigner.Engine.cSchemaPropertyBag
+    <System.ComponentModel.Browsable(False)> Public Property SchemaPropertyBag() As cSchemaPropertyBag
         Get
             If _schemaPropertyBag Is Nothing Then
                 ' Created on first read and linked back to this window. A bag set through the
                 ' setter is not linked.
-                _schemaPropertyBag = New Engine.cSchemaPropertyBag
+                _schemaPropertyBag = New cSchemaPropertyBag
                 _schemaPropertyBag.PropertyWindow = Me
             End If
             Return _schemaPropertyBag
         End Get
-        Set(ByVal value As Engine.cSchemaPropertyBag)
+        Set(ByVal value As cSchemaPropertyBag)
             _schemaPropertyBag = value
         End Set
     End Property

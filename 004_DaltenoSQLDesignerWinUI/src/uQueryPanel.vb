@@ -60,7 +60,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
     ''' </summary>
     ''' <returns>The first group-based UI object.</returns>
     ''' <remarks>May return a uConditionGroup or a uReturnGroup</remarks>
-    Public Function CreateGroup(ByVal Engine As Engine.Common.IEngineGroup) As Engine.Common.IUIGroup
+    Public Function CreateGroup(ByVal Engine As Engine.Common.IEngineGroup) As Engine.Common.IUIGroup Implements ISQLGUI.CreateGroup
         Try
             ' Query-definition-changed events are held back while the UI is built. The Finally
             ' block resumes them even if building throws, including after NewGroupCreated has
@@ -137,7 +137,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
     ''' The row is only created here, and AddToGroup places it later. In Criteria mode
     ''' engineObject must be a cCondition, otherwise a cReturnField, or the cast throws.
     ''' </summary>
-    Public Function CreateRow(ByVal engineObject As Engine.Common.IEngineObject) As Engine.Common.IUIObject
+    Public Function CreateRow(ByVal engineObject As Engine.Common.IEngineObject) As Engine.Common.IUIObject Implements ISQLGUI.CreateRow
         'ALWAYS created in the UI object when an object on the query is created.
         If PanelMode = PanelModes.Criteria Then
             Return New uCriteriaRow(CType(engineObject, Engine.Query.cCondition), Me)
@@ -146,11 +146,11 @@ Imports Dalteno.SQLDesigner.Engine.Query
         End If
     End Function
 
-    Public Sub AddToGroup(ByVal engineObject As Common.IEngineObject, ByVal group As Common.IEngineGroup)
+    Public Sub AddToGroup(ByVal engineObject As Common.IEngineObject, ByVal group As Common.IEngineGroup) Implements ISQLGUI.AddToGroup
         Me.AddToGroup(engineObject, group, Nothing)
     End Sub
 
-    Public Sub AddToGroup(ByVal engineObject As Common.IEngineObject, ByVal group As Common.IEngineGroup, ByVal InsertBefore As Common.IEngineObject)
+    Public Sub AddToGroup(ByVal engineObject As Common.IEngineObject, ByVal group As Common.IEngineGroup, ByVal InsertBefore As Common.IEngineObject) Implements ISQLGUI.AddToGroup
         pnlRows.SuspendLayout()
 
         If TypeOf engineObject Is IConditionEngine Then
@@ -210,7 +210,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
     End Sub
 
     Private _DisableUI As Boolean
-    Public Sub DisableUI(ByVal message As String)
+    Public Sub DisableUI(ByVal message As String) Implements ISQLGUI.DisableUI
         lbl_NoQueryLoaded.Visible = True
         lbl_NoQueryLoaded.Text = message
         _DisableUI = True
@@ -220,7 +220,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
     ''' Clears the UI
     ''' </summary>
     ''' <remarks></remarks>
-    Public Sub Clear()
+    Public Sub Clear() Implements ISQLGUI.Clear
         ' Criteria mode clears only the engine-side UI, while return-field mode also removes
         ' the group control from the panel.
         If PanelMode = Engine.Common.PanelModes.Criteria Then
@@ -369,9 +369,9 @@ Imports Dalteno.SQLDesigner.Engine.Query
 
         If _Query.Schema IsNot Nothing Then
             If Mode = PanelModes.Criteria Then
-                sce = _Query.Schema.ObtainSelectElements(Common.SelectElementContexts.Criteria)
+                sce = _Query.Schema.ObtainSelectElements(Common.SelectElementContexts.SelectForCriteria)
             Else
-                sce = _Query.Schema.ObtainSelectElements(Common.SelectElementContexts.ReturnValue)
+                sce = _Query.Schema.ObtainSelectElements(Common.SelectElementContexts.SelectForReturnfields)
             End If
         End If
 
@@ -420,7 +420,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
         ' This requires _Query.Schema to be set. Only elements compatible with the compared
         ' field's data type are listed.
         sce = _Query.Schema.ObtainSelectElements(_Query.Schema.SchemaPresentationMode, _
-                                                 Common.SelectElementContexts.Criteria, _
+                                                 Common.SelectElementContexts.SelectForCriteria, _
                                                  FieldToCompare.FieldDataType)
 
         'sce() should be set from ObtainSelectElements() now.
@@ -440,7 +440,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
         Dim e As Engine.Common.QueryNeedsFunctionListEventArgs = Query.ObtainFunctionList(ForThisCondition, Context)
 
         'Should we build the functions list?
-        If Context <> CriteriaContext.Values OrElse ForThisCondition.ValueProvider Is Nothing OrElse (ForThisCondition.ConditionValueCount = 1) Then
+        If Context <> CriteriaContext.Value OrElse ForThisCondition.ValueProvider Is Nothing OrElse (ForThisCondition.ConditionValueCount = 1) Then
             'Note: This should never be greater than 1 value, the ValueMenuSetup editor supports singular values only.
             'Note: This check is here to support the old model of custom ConditionValueGroups where one of many values
             'is provided by the individual groups.
@@ -468,7 +468,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
     Private Function AddFunctions(ByVal FromThisFunctionList As cValueFunctionList, ByVal ForThisCondition As cCondition, ByRef RootMenuItem As CommonUI.ValueMenuItem, ByVal AlwaysValid As Boolean, ByVal Context As CriteriaContext) As Boolean
         Dim ret As Boolean
 
-        If Context <> CriteriaContext.Values OrElse ForThisCondition.ValueProvider Is Nothing OrElse (ForThisCondition.ConditionValueCount = 1) Then
+        If Context <> CriteriaContext.Value OrElse ForThisCondition.ValueProvider Is Nothing OrElse (ForThisCondition.ConditionValueCount = 1) Then
             If FromThisFunctionList IsNot Nothing Then
                 For Each fn As cValueFunction In FromThisFunctionList
                     If fn.ValueProvider Is Nothing Then
@@ -495,7 +495,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
                                     Dim ct As cComparisonType = Query.Schema.ComparisonTypes.FindByName(str(i))
                                     If ct IsNot Nothing Then
                                         'Add the function as a system function (new schema element type)
-                                        Dim nse As New Engine.Schema.cSchemaElement(Common.SchemaElementTypes.ValueFunction, fn, i)
+                                        Dim nse As New Engine.Schema.cSchemaElement(Common.SchemaElementTypes.FunctionElement, fn, i)
                                         Dim nse2 As New CommonUI.SchemaElementMenuItem(nse)
 
                                         If tmp Is Nothing Then
@@ -510,13 +510,13 @@ Imports Dalteno.SQLDesigner.Engine.Query
                         End If
                     Else
                         'IF OUR VALUE IS IS OR IS NOT IN (LIST)!!!
-                        If Context = CriteriaContext.Value OrElse Context = CriteriaContext.Values Then
+                        If Context = CriteriaContext.Value OrElse Context = CriteriaContext.Value Then
                             If fn.AppliesTo(ForThisCondition.ComparisonField.FieldDataType) Then
                                 ' For list comparisons such as IN, a provider function is
                                 ' offered only if it supports list mode.
                                 If Not (ForThisCondition.ComparisonType.IsList) OrElse (ForThisCondition.ComparisonType.IsList AndAlso fn.ValueProvider.SupportsListMode) Then
 
-                                    Dim nse As New Engine.Schema.cSchemaElement(Common.SchemaElementTypes.ValueFunction, fn, 0)
+                                    Dim nse As New Engine.Schema.cSchemaElement(Common.SchemaElementTypes.FunctionElement, fn, 0)
                                     Dim nse2 As New CommonUI.SchemaElementMenuItem(nse)
 
                                     RootMenuItem.MenuItems.Add(nse2)
@@ -531,14 +531,14 @@ Imports Dalteno.SQLDesigner.Engine.Query
             ' This branch is reached only in the Values context when the condition already has
             ' a provider with several values. Only the function that owns that same provider
             ' instance is offered, and Exit For limits the menu to one item.
-            If (Context = CriteriaContext.Value) OrElse (Context = CriteriaContext.Values) Then
+            If (Context = CriteriaContext.Value) OrElse (Context = CriteriaContext.Value) Then
                 For Each fn As cValueFunction In FromThisFunctionList
                     If fn.AppliesTo(ForThisCondition.ComparisonField.FieldDataType) Then
                         If ForThisCondition.ValueProvider Is fn.ValueProvider Then
 
                             If Not (ForThisCondition.ComparisonType.IsList) OrElse (ForThisCondition.ComparisonType.IsList AndAlso fn.ValueProvider.SupportsListMode) Then
 
-                                Dim nse As New Engine.Schema.cSchemaElement(Common.SchemaElementTypes.ValueFunction, fn, 0)
+                                Dim nse As New Engine.Schema.cSchemaElement(Common.SchemaElementTypes.FunctionElement, fn, 0)
                                 Dim nse2 As New CommonUI.SchemaElementMenuItem(nse)
 
                                 RootMenuItem.MenuItems.Add(nse2)
@@ -567,9 +567,9 @@ Imports Dalteno.SQLDesigner.Engine.Query
                 Dim et As Common.SchemaElementTypes = CType(sender, CommonUI.SchemaElementMenuItem).Element.SchemaElementType
 
                 Select Case et
-                    Case Common.SchemaElementTypes.ValueFunction
+                    Case Common.SchemaElementTypes.FunctionElement
                         If CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunction.ValueProvider Is Nothing Then
-                            ucr.Engine.ValueSourceType = Common.ValueSourceTypes.Function
+                            ucr.Engine.ValueSourceType = Common.ValueSourceTypes.FunctionResult
                             ucr.Engine.ValueSourceTitle = CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunction.TokenName
                             ' ValueFunctionIndex selects which of the function's comparison
                             ' types the chosen menu entry stands for.
@@ -588,7 +588,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
                                 ucr.Engine.ComparisonTypeName = ""
                             End If
 
-                            ucr.Engine.ValueSourceType = Common.ValueSourceTypes.Function
+                            ucr.Engine.ValueSourceType = Common.ValueSourceTypes.FunctionResult
                             ucr.Engine.ValueSourceTitle = CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunction.TokenName
                             ucr.Engine.ValueProvider = CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunction.ValueProvider
                         End If
@@ -640,8 +640,8 @@ Imports Dalteno.SQLDesigner.Engine.Query
                 Dim VSType As ValueSourceTypes = ucr.Engine.ValueSourceType
 
                 Select Case CType(sender, CommonUI.ValueMenuItem).ValueSource
-                    Case ValueSourceTypes.Value
-                        ucr.Engine.ValueSourceType = ValueSourceTypes.Value
+                    Case ValueSourceTypes.QueryEditor
+                        ucr.Engine.ValueSourceType = ValueSourceTypes.QueryEditor
 
                         If VSType <> ucr.Engine.ValueSourceType Then
                             ' Switching to Value rebuilds the value labels, so the menu's
@@ -652,7 +652,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
                         Else
                             ActivateEditor(ucr, CType(cm_Values.SourceControl, System.Windows.Forms.LinkLabel), CType(sender, CommonUI.ValueMenuItem).AlternateEditor)
                         End If
-                    Case ValueSourceTypes.Prompt
+                    Case ValueSourceTypes.UserPrompt
                         Dim PrevTitle As String = ucr.Engine.ValueSourceTitle
 
                         ' When switching from another source, the old title is cleared so the
@@ -665,16 +665,16 @@ Imports Dalteno.SQLDesigner.Engine.Query
 
                         Select Case fUserPromptSetup.ShowForm(sTitle)
                             Case Windows.Forms.DialogResult.OK
-                                ucr.Engine.ValueSourceType = ValueSourceTypes.Prompt
+                                ucr.Engine.ValueSourceType = ValueSourceTypes.UserPrompt
                                 ucr.Engine.ValueSourceTitle = sTitle
                             ' If the dialog is cancelled, the previous source type is
                             ' restored. A Value row gets an empty title and refreshed labels,
                             ' and a Field row gets its old title back.
                             Case Else
-                                If VSType = ValueSourceTypes.Value Then
+                                If VSType = ValueSourceTypes.QueryEditor Then
                                     ucr.Engine.ValueSourceTitle = String.Empty
                                     ucr.RefreshValueLinkLabels()
-                                ElseIf VSType = ValueSourceTypes.Field Then
+                                ElseIf VSType = ValueSourceTypes.FieldValue Then
                                     ucr.Engine.ValueSourceTitle = PrevTitle
                                 End If
                                 ucr.Engine.ValueSourceType = VSType
@@ -684,16 +684,16 @@ Imports Dalteno.SQLDesigner.Engine.Query
                 Dim et As Common.SchemaElementTypes = CType(sender, CommonUI.SchemaElementMenuItem).Element.SchemaElementType
 
                 Select Case et
-                    Case Common.SchemaElementTypes.Fields
-                        ucr.Engine.ValueSourceType = ValueSourceTypes.Field
+                    Case Common.SchemaElementTypes.FieldElement
+                        ucr.Engine.ValueSourceType = ValueSourceTypes.FieldValue
                         ucr.Engine.ValueSourceTitle = CType(sender, CommonUI.SchemaElementMenuItem).Element.FieldObject.FullFieldName
-                    Case Common.SchemaElementTypes.ValueFunction
+                    Case Common.SchemaElementTypes.FunctionElement
                         If CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunction.ValueProvider Is Nothing Then
-                            ucr.Engine.ValueSourceType = ValueSourceTypes.Function
+                            ucr.Engine.ValueSourceType = ValueSourceTypes.FunctionResult
                             ucr.Engine.ValueSourceTitle = CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunction.TokenName
                             ucr.Engine.ComparisonTypeName = CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunction.ImplementsComparisonTypes(CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunctionIndex)
                         Else
-                            ucr.Engine.ValueSourceType = ValueSourceTypes.Function
+                            ucr.Engine.ValueSourceType = ValueSourceTypes.FunctionResult
                             ucr.Engine.ValueSourceTitle = CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunction.TokenName
                             ucr.Engine.ValueProvider = CType(sender, CommonUI.SchemaElementMenuItem).Element.ValueFunction.ValueProvider
                             ' A function with a provider opens its editor at once on the
@@ -713,7 +713,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
             ' A date value whose stored text has a non-midnight time part, for example 13:30,
             ' switches to the alternate editor so that the time is not dropped. Values that
             ' fail to parse are ignored.
-            If Not (alternateEditor) AndAlso CriteriaRowObj.Engine.ComparisonField.FieldDataType = Common.fieldDataTypes.DateTime Then
+            If Not (alternateEditor) AndAlso CriteriaRowObj.Engine.ComparisonField.FieldDataType = Common.fieldDataTypes.DateType Then
                 Dim x As String() = CriteriaRowObj.Engine.ConditionValues
                 Dim y As DateTime
 
@@ -739,7 +739,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
 
             ' When the provider names no editor type, the query is asked for a custom editor.
             If t Is Nothing Then
-                t = CriteriaRowObj.Engine.MyParent.Query.ObtainCustomEditor(CriteriaRowObj.Engine, False)
+                t = CriteriaRowObj.Engine.Parent.Query.ObtainCustomEditor(CriteriaRowObj.Engine, False)
             End If
 
             Ctrl = Editors.Helpers.CreateEditor(t, CriteriaRowObj.Engine)
@@ -763,33 +763,33 @@ Imports Dalteno.SQLDesigner.Engine.Query
         ' menu.
         If ForThisCondition.ValueProvider Is Nothing OrElse (ForThisCondition.ConditionValueCount = 1) Then
             If IsEnumFlagSet(CriteriaValueMenuItems, ValueMenuItems.EnterValue) Then
-                cm_Values.MenuItems.Add(New CommonUI.ValueMenuItem("Enter Value", Common.ValueSourceTypes.Value))
+                cm_Values.MenuItems.Add(New CommonUI.ValueMenuItem("Enter Value", Common.ValueSourceTypes.QueryEditor))
                 ' The time variant is offered only for DateTime fields with the normal editor.
                 ' Its third argument sets AlternateEditor, which ValueClicked passes on to
                 ' ActivateEditor.
-                If ForThisCondition.ComparisonField.ValueEditorData.ValueEditorType = Common.ValueEditorTypes.Normal AndAlso
-                   ForThisCondition.ComparisonField.FieldDataType = Common.fieldDataTypes.DateTime Then _
-                    cm_Values.MenuItems.Add(New CommonUI.ValueMenuItem("Enter Value (with Time)", Common.ValueSourceTypes.Value, True))
+                If ForThisCondition.ComparisonField.ValueEditorData.ValueEditorType = Common.ValueEditorTypes.PlainText AndAlso
+                   ForThisCondition.ComparisonField.FieldDataType = Common.fieldDataTypes.DateType Then _
+                    cm_Values.MenuItems.Add(New CommonUI.ValueMenuItem("Enter Value (with Time)", Common.ValueSourceTypes.QueryEditor, True))
             End If
             If IsEnumFlagSet(CriteriaValueMenuItems, ValueMenuItems.Prompt) Then
-                cm_Values.MenuItems.Add(New CommonUI.ValueMenuItem("Enter Prompt for Value", Common.ValueSourceTypes.Prompt))
+                cm_Values.MenuItems.Add(New CommonUI.ValueMenuItem("Enter Prompt for Value", Common.ValueSourceTypes.UserPrompt))
             End If
             If IsEnumFlagSet(CriteriaValueMenuItems, ValueMenuItems.Field) Then
                 ' Comparing against another field is not offered in Combo groups.
-                If Not (ForThisCondition.MyParent.Mode = ConditionsModes.Combo) Then        'Don't allow this option if in a combobox group.
-                    Item = New CommonUI.ValueMenuItem("Choose Field Value", Common.ValueSourceTypes.Field)
+                If Not (ForThisCondition.Parent.Mode = ConditionsModes.Combo) Then        'Don't allow this option if in a combobox group.
+                    Item = New CommonUI.ValueMenuItem("Choose Field Value", Common.ValueSourceTypes.FieldValue)
                     BuildComparableFieldsMenu(ForThisCondition.ComparisonField, Item)
                     cm_Values.MenuItems.Add(Item)
                 End If
             End If
             If IsEnumFlagSet(CriteriaValueMenuItems, ValueMenuItems.SpecialFunction) Then
-                Item = New CommonUI.ValueMenuItem("Choose Special Value", Common.ValueSourceTypes.Function)
-                If AddFunctionTokenList(ForThisCondition, Item, CriteriaContext.Values) Then cm_Values.MenuItems.Add(Item)
+                Item = New CommonUI.ValueMenuItem("Choose Special Value", Common.ValueSourceTypes.FunctionResult)
+                If AddFunctionTokenList(ForThisCondition, Item, CriteriaContext.Value) Then cm_Values.MenuItems.Add(Item)
             End If
         Else
             If IsEnumFlagSet(CriteriaValueMenuItems, ValueMenuItems.SpecialFunction) Then
-                Item = New CommonUI.ValueMenuItem("Choose Special Value", Common.ValueSourceTypes.Function)
-                If AddFunctionTokenList(ForThisCondition, Item, CriteriaContext.Values) Then cm_Values.MenuItems.Add(Item)
+                Item = New CommonUI.ValueMenuItem("Choose Special Value", Common.ValueSourceTypes.FunctionResult)
+                If AddFunctionTokenList(ForThisCondition, Item, CriteriaContext.Value) Then cm_Values.MenuItems.Add(Item)
             End If
         End If
     End Sub
@@ -805,7 +805,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
 
             'Skip adding things directly to the menu, as they must be checked.  Always add all other objects.
             If CompatableWith = 0 OrElse mnu.Element.Child(y).SchemaElementType = SchemaElementTypes.MenuCaption OrElse mnu.Element.Child(y).SchemaElementType = SchemaElementTypes.Variables OrElse _
-               (mnu.Element.Child(y).SchemaElementType = SchemaElementTypes.Fields AndAlso mnu.Element.Child(y).FieldObject.CheckCompatable(CompatableWith)) Then
+               (mnu.Element.Child(y).SchemaElementType = SchemaElementTypes.FieldElement AndAlso mnu.Element.Child(y).FieldObject.CheckCompatable(CompatableWith)) Then
                 Dim mnu2 As New CommonUI.SchemaElementMenuItem(mnu.Element.Child(y))
 
                 mnu.MenuItems.Add(mnu2)
@@ -853,7 +853,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
             End If
         End If
 
-        Dim fMenu As New CommonUI.ValueMenuItem("Choose Special Value", Common.ValueSourceTypes.Function)
+        Dim fMenu As New CommonUI.ValueMenuItem("Choose Special Value", Common.ValueSourceTypes.FunctionResult)
         ' Special functions are appended after the operators and only when at least one
         ' applies.
         If AddFunctionTokenList(ForThisCondition, fMenu, CriteriaContext.Operator) Then cm_Operators.MenuItems.Add(fMenu)
@@ -891,19 +891,19 @@ Imports Dalteno.SQLDesigner.Engine.Query
 
             ' With grouped results, the parent group decides whether this condition may change
             ' its aggregation type.
-            If cnd.MyParent.Query.ResultGrouping = Common.ResultGroupingTypes.WithinGroups Then
+            If cnd.Parent.Query.ResultGrouping = Common.ResultGroupingTypes.GroupBy Then
                 If cnd.ComparisonField IsNot Nothing AndAlso Not (cnd.ComparisonField.ReturnsAggregate) Then
-                    Select Case cnd.MyParent.IsGroupOKForConditionType(cnd, Not (cnd.ReturnsAggregate))
-                        Case cConditionGroup.ConditionAggregationValidationResults.Passed
+                    Select Case cnd.Parent.IsGroupOKForConditionType(cnd, Not (cnd.ReturnsAggregate))
+                        Case cConditionGroup.ConditionAggregationValidationResults.PassedAllChecks
                             _aggregateFunctionMenu.Enabled = True
                             _aggregateFunctionMenu.Visible = True
                             _aggregateFunctionMenu.Text = "Aggregation..."
                             ToggleAggregateFunctions(CType(engineObject, Engine.Query.cCondition))
-                        Case cConditionGroup.ConditionAggregationValidationResults.ComparisonModeMismatch
+                        Case cConditionGroup.ConditionAggregationValidationResults.FailedParentCheck
                             _aggregateFunctionMenu.Text = "Cannot mix aggregation types with parent group."
                             _aggregateFunctionMenu.Visible = True
                             _aggregateFunctionMenu.Enabled = False
-                        Case cConditionGroup.ConditionAggregationValidationResults.OrGroupWithMixedAggregation
+                        Case cConditionGroup.ConditionAggregationValidationResults.FailedSiblingTypeCheck
                             _aggregateFunctionMenu.Text = "Cannot mix aggregation in an 'or group'."
                             _aggregateFunctionMenu.Visible = True
                             _aggregateFunctionMenu.Enabled = False
@@ -936,11 +936,11 @@ Imports Dalteno.SQLDesigner.Engine.Query
 
         If TypeOf engineObject Is Engine.Query.cCondition Then
             fld = CType(engineObject, Engine.Query.cCondition).ComparisonField
-            hasAggregation = (CType(engineObject, Engine.Query.cCondition).AggregationType <> cCondition.AggregationTypes.None)
-            If CType(engineObject, Engine.Query.cCondition).MyParent.Query.ResultGrouping = Common.ResultGroupingTypes.WithinGroups Then IsGroupedCriteria = True
+            hasAggregation = (CType(engineObject, Engine.Query.cCondition).AggregationType <> Common.AggregateFunctions.None)
+            If CType(engineObject, Engine.Query.cCondition).Parent.Query.ResultGrouping = Common.ResultGroupingTypes.GroupBy Then IsGroupedCriteria = True
         ElseIf TypeOf engineObject Is Engine.Query.cReturnField Then
             fld = CType(engineObject, Engine.Query.cReturnField).Field
-            hasAggregation = (CType(engineObject, Engine.Query.cReturnField).AggregationType <> cReturnField.AggregationTypes.None)
+            hasAggregation = (CType(engineObject, Engine.Query.cReturnField).AggregationType <> Common.AggregateFunctions.None)
         End If
 
         If TypeOf engineObject Is Engine.Query.cReturnField OrElse IsGroupedCriteria Then
@@ -951,23 +951,23 @@ Imports Dalteno.SQLDesigner.Engine.Query
                 ' Any allow neither Average nor Sum. Numeric, Currency and String allow all of
                 ' them.
                 Select Case fld.FieldDataType
-                    Case Common.fieldDataTypes.Logical
-                        _aggregateFunctionMenu.DisableAggregateFunctions(Common.AggregateFunctions.Average Or _
-                                                                         Common.AggregateFunctions.Sum Or _
-                                                                         Common.AggregateFunctions.Minimum Or _
-                                                                         Common.AggregateFunctions.Maximum, hasAggregation)
-                    Case Common.fieldDataTypes.DateTime
-                        _aggregateFunctionMenu.DisableAggregateFunctions(Common.AggregateFunctions.Average Or _
-                                                                         Common.AggregateFunctions.Sum, hasAggregation)
-                    Case Common.fieldDataTypes.Numeric
+                    Case Common.fieldDataTypes.BooleanType
+                        _aggregateFunctionMenu.DisableAggregateFunctions(Common.AggregateFunctions.fnAvg Or _
+                                                                         Common.AggregateFunctions.fnSum Or _
+                                                                         Common.AggregateFunctions.fnMin Or _
+                                                                         Common.AggregateFunctions.fnMax, hasAggregation)
+                    Case Common.fieldDataTypes.DateType
+                        _aggregateFunctionMenu.DisableAggregateFunctions(Common.AggregateFunctions.fnAvg Or _
+                                                                         Common.AggregateFunctions.fnSum, hasAggregation)
+                    Case Common.fieldDataTypes.DecimalType
                         _aggregateFunctionMenu.DisableAggregateFunctions(False, hasAggregation)
-                    Case Common.fieldDataTypes.Currency
+                    Case Common.fieldDataTypes.DecimalType
                         _aggregateFunctionMenu.DisableAggregateFunctions(False, hasAggregation)
-                    Case Common.fieldDataTypes.String
+                    Case Common.fieldDataTypes.StringType
                         _aggregateFunctionMenu.DisableAggregateFunctions(False, hasAggregation)
-                    Case Common.fieldDataTypes.Any
-                        _aggregateFunctionMenu.DisableAggregateFunctions(Common.AggregateFunctions.Average Or _
-                                                                         Common.AggregateFunctions.Sum, hasAggregation)
+                    Case Common.fieldDataTypes.NotSpecified
+                        _aggregateFunctionMenu.DisableAggregateFunctions(Common.AggregateFunctions.fnAvg Or _
+                                                                         Common.AggregateFunctions.fnSum, hasAggregation)
                 End Select
             End If
         Else
@@ -977,7 +977,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
     End Sub
 
     Private Sub AggregateMenuClick(ByVal sender As CommonUI.AggregateMenuItem, ByVal e As System.EventArgs)
-        If PanelMode = PanelModes.ReturnField Then
+        If PanelMode = PanelModes.ReturnSet Then
             ' This acts on SelectedRow, which must be a row of the type matching PanelMode.
             CType(SelectedRow, uReturnFieldRow).Engine.AggregationType = sender.AggregateFunction
         Else
@@ -1095,7 +1095,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
         Return False
     End Function
 
-    Public Property Query() As cQuery
+    Public Property Query() As cQuery Implements ISQLGUI.Query
         Get
             Return _Query
         End Get
@@ -1281,7 +1281,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
     Private tom As TabOrderManager = New TabOrderManager(Me)
 
     Private _panelMode As Common.PanelModes
-    Public Property PanelMode() As Common.PanelModes Implements Engine.Common.ISQLGUI.Mode
+    Public Property PanelMode() As Common.PanelModes Implements Engine.Common.ISQLGUI.PanelMode
         Get
             Return _panelMode
         End Get
@@ -1364,7 +1364,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
                 ' In return-field mode, every message other than a button-down inside the
                 ' panel is forwarded to the return group under the cursor, together with the
                 ' screen position.
-                If _panelMode = PanelModes.ReturnField Then
+                If _panelMode = PanelModes.ReturnSet Then
                     Dim underCursor As Control = Me.GetChildAtPoint(Me.PointToClient(CursorPosition))
 
                     If TypeOf underCursor Is uReturnGroup Then
@@ -1480,7 +1480,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
 #Region " Repaint logic "
 
     Private _canRedraw As Boolean = True
-    Public Property Redraw() As Boolean
+    Public Property Redraw() As Boolean Implements ISQLGUI.Redraw
         Get
             Return _canRedraw
         End Get

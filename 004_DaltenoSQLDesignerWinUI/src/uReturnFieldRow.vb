@@ -1,6 +1,5 @@
 Imports Dalteno.SQLDesigner.Engine.Common
 Imports Dalteno.SQLDesigner.Engine
-Imports Dalteno.SQLDesigner.WinUI.Common
 
 ''' <summary>
 ''' This is hidden from the toolbox because the only constructor needs a field and a design panel.
@@ -101,7 +100,7 @@ Public Class uReturnFieldRow
         End Get
     End Property
 
-    Public Sub RefreshSort()
+    Public Sub RefreshSort() Implements ISelectObject.RefreshSort
 
         Select Case Me.SortDirection
             Case sortDirections.Ascending
@@ -140,7 +139,7 @@ Public Class uReturnFieldRow
         If DesignControl.ReadOnly Then Exit Sub
         ' The owner is set before the shared fields menu is rebuilt and shown for this row.
         DesignControl.cm_Fields.Owner = Me
-        DesignControl.RebuildFieldsMenu(PanelModes.SimpleMode)
+        DesignControl.RebuildFieldsMenu(PanelModes.ReturnSet)
         ' A mouse click opens the menu at the cursor. Otherwise, such as from the keyboard, it
         ' opens below the label.
         If lnk_Field.ClientRectangle.Contains(lnk_Field.PointToClient(Control.MousePosition)) Then

@@ -1,7 +1,7 @@
 Partial Class uReturnGroup
     Inherits Dalteno.SQLDesigner.WinUI.uGroupBase
 
-    Friend WithEvents cm_Sort As Dalteno.CommonUI.ContextMenuEx
+    Friend WithEvents cm_Sort As Dalteno.SQLDesigner.WinUI.CommonUI.ContextMenuEx
     Friend WithEvents pnl_RGCommandArea As System.Windows.Forms.Panel
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then

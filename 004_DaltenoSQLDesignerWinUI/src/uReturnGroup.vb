@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
 
-Imports Dalteno.CommonUI
+Imports Dalteno.SQLDesigner.WinUI.CommonUI
 Imports Dalteno.SQLDesigner.Engine.Common
 
 <System.ComponentModel.ToolboxItem(False)> _
@@ -237,7 +237,7 @@ Partial Public Class uReturnGroup
 
     Private Sub cm_GroupBehaviors_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnu_GroupBehaviour_All.Click, mnu_GroupBehaviour_Distinct.Click
         If sender Is Me.mnu_GroupBehaviour_All Then
-            _designControl.Query.ResultGrouping = ResultGroupingTypes.NoGroup
+            _designControl.Query.ResultGrouping = ResultGroupingTypes.AllRows
         ElseIf sender Is Me.mnu_GroupBehaviour_Distinct Then
             _designControl.Query.ResultGrouping = ResultGroupingTypes.Distinct
         End If
@@ -429,7 +429,7 @@ Partial Public Class uReturnGroup
     Public WriteOnly Property [GroupBehavior]() As ResultGroupingTypes Implements Engine.Common.ISelectGroup.GroupBehavior
         Set(ByVal Value As Engine.Common.ResultGroupingTypes)
             Select Case Value
-                Case ResultGroupingTypes.NoGroup
+                Case ResultGroupingTypes.AllRows
                     Me.lnk_BannerText.Text = String.Format(BannerText, "all rows")
                     ' LinkArea(7, 8) underlines exactly "all rows" (8 characters) after the
                     ' 7-character prefix; 553 uses 24 for "excluding duplicate rows" and 557 uses

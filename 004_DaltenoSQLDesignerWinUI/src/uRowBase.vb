@@ -41,7 +41,7 @@ Partial Public Class uRowBase
         Me.SetStyle(ControlStyles.SupportsTransparentBackColor, True)
     End Sub
 
-    Public Sub Close()
+    Public Sub Close() Implements IUIObject.Close
         ' Closing runs while the row is still in its group's Rows, so overrides can still
         ' reach the group.
         Closing()
@@ -52,7 +52,7 @@ Partial Public Class uRowBase
     End Sub
 
 #Region "Public Properties"
-    Public Shadows Property Height() As Integer
+    Public Shadows Property Height() As Integer Implements IUIObject.Height
         Get
             Return MyBase.Height
         End Get
@@ -74,7 +74,7 @@ Partial Public Class uRowBase
         End Set
     End Property
 
-    Public Property BackColorIndex() As ColorIndex
+    Public Property BackColorIndex() As ColorIndex Implements IUIObject.BackColorIndex
         Get
             Return _backcolorindex
         End Get
@@ -89,11 +89,11 @@ Partial Public Class uRowBase
 
             ' Any other index leaves the current background as it is.
             Select Case Value
-                Case ColorIndex.GroupColor1
+                Case ColorIndex.One
                     Me.BackColor = DesignControl.GroupColor1
-                Case ColorIndex.GroupColor2
+                Case ColorIndex.Two
                     Me.BackColor = DesignControl.GroupColor2
-                Case ColorIndex.GroupColor3
+                Case ColorIndex.Three
                     Me.BackColor = DesignControl.GroupColor3
             End Select
         End Set
@@ -131,7 +131,7 @@ Partial Public Class uRowBase
         End Set
     End Property
 
-    Public Property ShowAsInvalid() As Boolean
+    Public Property ShowAsInvalid() As Boolean Implements IUIObject.ShowAsInvalid
         Get
             Return _ShowAsInvalid
         End Get

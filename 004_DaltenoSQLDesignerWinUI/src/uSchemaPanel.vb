@@ -238,13 +238,13 @@ Public Class uSchemaPanel
         fEDit.txt_SchemaVersion.Text = CStr(Me._Schema.SchemaVersion)
         ' A mode that matches no case leaves all three radio buttons unchecked.
         Select Case Me._Schema.SchemaPresentationMode
-            Case SchemaPresentationModes.FieldsCascading : fEDit.rad_FieldsCascade.Checked = True
-            Case SchemaPresentationModes.FlatList : fEDit.rad_FlatList.Checked = True
-            Case SchemaPresentationModes.Grouped : fEDit.rad_GroupList.Checked = True
+            Case SchemaPresentationModes.CascadingElements : fEDit.rad_FieldsCascade.Checked = True
+            Case SchemaPresentationModes.FlatListElements : fEDit.rad_FlatList.Checked = True
+            Case SchemaPresentationModes.GroupedElements : fEDit.rad_GroupList.Checked = True
         End Select
         ' Any preference other than UseDisplayName is shown as the actual-name option, and that
         ' option saves as UseSearchName.
-        If _Schema.AliasPreference = AliasDefaultPreferences.UseDisplayName Then
+        If _Schema.AliasPreference = AliasDefaultPreferences.DisplayName Then
             fEDit.rad_Alias_UseDisplay.Checked = True
         Else
             fEDit.rad_Alias_UseActual.Checked = True
@@ -267,17 +267,17 @@ Public Class uSchemaPanel
             ' Anything other than cascade or flat list is saved as Grouped, including the case
             ' where no radio button is checked.
             If fEDit.rad_FieldsCascade.Checked = True Then
-                Me._Schema.SchemaPresentationMode = Engine.Common.SchemaPresentationModes.FieldsCascading
+                Me._Schema.SchemaPresentationMode = Engine.Common.SchemaPresentationModes.CascadingElements
             ElseIf fEDit.rad_FlatList.Checked = True Then
-                Me._Schema.SchemaPresentationMode = Engine.Common.SchemaPresentationModes.FlatList
+                Me._Schema.SchemaPresentationMode = Engine.Common.SchemaPresentationModes.FlatListElements
             Else
-                Me._Schema.SchemaPresentationMode = Engine.Common.SchemaPresentationModes.Grouped
+                Me._Schema.SchemaPresentationMode = Engine.Common.SchemaPresentationModes.GroupedElements
             End If
 
             If fEDit.rad_Alias_UseDisplay.Checked Then
-                _Schema.AliasPreference = AliasDefaultPreferences.UseDisplayName
+                _Schema.AliasPreference = AliasDefaultPreferences.DisplayName
             Else
-                _Schema.AliasPreference = AliasDefaultPreferences.UseSearchName
+                _Schema.AliasPreference = AliasDefaultPreferences.NoAlias
             End If
 
             _Schema.SchemaForceEnableUnicodeStrings = fEDit.chk_SchemaForceUnicode.Checked
@@ -302,7 +302,7 @@ Public Class uSchemaPanel
     ''' <summary>
     ''' Closes the UI, and clears tables based on the removal event for each table
     ''' </summary>
-    Public Sub CloseUI()
+    Public Sub CloseUI() Implements Engine.Common.ISQLDesignerGUI.CloseUI
         CloseUI(True)
     End Sub
 
@@ -386,7 +386,7 @@ Public Class uSchemaPanel
 
     End Sub
 
-    Public ReadOnly Property ConnectionString As String Implements Engine.Common.ISQLDesignerGUI.ConnectionString
+    Public ReadOnly Property ConnectionString As String
         Get
             ' This fallback applies only when ConnectionStringSet was given Nothing. It reloads
             ' the setting without trimming it.
@@ -397,8 +397,7 @@ Public Class uSchemaPanel
         End Get
     End Property
 
-    Public Sub ConnectionStringSet(ByVal ConnectionString As String, ByVal Persist As Boolean) _
-                Implements Engine.Common.ISQLDesignerGUI.ConnectionStringSet
+    Public Sub ConnectionStringSet(ByVal ConnectionString As String, ByVal Persist As Boolean)
         Me._conStr = ConnectionString
         ' Without Persist, the string lasts only for the lifetime of this control.
         If Persist = True Then
@@ -407,8 +406,7 @@ Public Class uSchemaPanel
         End If
     End Sub
 
-    Public Function PromptForConnectionString(ByVal OfferToPersist As Boolean) As System.Windows.Forms.DialogResult _
-                                            Implements Engine.Common.ISQLDesignerGUI.PromptForConnectionString
+    Public Function PromptForConnectionString(ByVal OfferToPersist As Boolean) As System.Windows.Forms.DialogResult
         Dim eReturn As System.Windows.Forms.DialogResult = Windows.Forms.DialogResult.OK
         Dim sCon As String = Me.ConnectionString
 
@@ -435,7 +433,7 @@ Public Class uSchemaPanel
     ''' <summary>
     ''' Prompts the user to add data from a database
     ''' </summary>
-    Public Sub AddNewDatabaseObjects() Implements Engine.Common.ISQLDesignerGUI.AddNewDatabaseObjects
+    Public Sub AddNewDatabaseObjects()
 
         Dim fDB As fDBSelect
         Dim Conn As OleDbConnection = Nothing
@@ -1235,7 +1233,7 @@ Public Class uSchemaPanel
         End If
     End Sub
 
-    Public Sub RemoveTable(ByVal [Table] As Engine.Schema.cTable)
+    Public Sub RemoveTable(ByVal [Table] As Engine.Schema.cTable) Implements Engine.Common.ISQLDesignerGUI.RemoveTable
 
         ' The count is read before closing, so a value of 1 means this was the only table when the
         ' call began.

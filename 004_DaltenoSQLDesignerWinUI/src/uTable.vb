@@ -299,12 +299,12 @@ Public Class uTable
     ''' Clearing Parent first runs OnParentChanged, which drops SchemaPanel before Dispose clears
     ''' _table.
     ''' </summary>
-    Public Sub Close()
+    Public Sub Close() Implements ITableObject.Close
         Parent = Nothing
         Dispose()
     End Sub
 
-    Public Sub AddField(ByVal fld As Engine.Schema.cField)
+    Public Sub AddField(ByVal fld As Engine.Schema.cField) Implements ITableObject.AddField
         If SchemaPanel.UseFriendlyNamesInPanel Then
             lst_Fields.Items.Add(New CommonUI.ListBoxMember(fld, fld.DisplayName))
         Else
@@ -316,7 +316,7 @@ Public Class uTable
     ''' Matches by instance, not by name. Only the first match is removed, and nothing happens if
     ''' the field is not listed.
     ''' </summary>
-    Public Sub RemoveField(ByVal fld As Engine.Schema.cField)
+    Public Sub RemoveField(ByVal fld As Engine.Schema.cField) Implements ITableObject.RemoveField
         Dim i As Integer
         For i = 0 To lst_Fields.Items.Count - 1
             If CType(CType(lst_Fields.Items(i), CommonUI.ListBoxMember).ValueMember, Engine.Schema.cField) Is fld Then
@@ -329,7 +329,7 @@ Public Class uTable
     ''' <summary>
     ''' Rebuilds the whole list, so the current field selection is lost.
     ''' </summary>
-    Public Sub RefreshNames()
+    Public Sub RefreshNames() Implements ITableObject.RefreshNames
         If SchemaPanel.UseFriendlyNamesInPanel Then
             TableName = _table.DisplayName
         Else
@@ -494,7 +494,7 @@ Public Class uTable
     ''' <summary>
     ''' Clears the table's back-reference before removing the control from its container.
     ''' </summary>
-    Public Sub CloseUI()
+    Public Sub CloseUI() Implements ITableObject.CloseUI
         _table.TableUI = Nothing
         If Not (Parent Is Nothing) Then
             Parent.Controls.Remove(Me)

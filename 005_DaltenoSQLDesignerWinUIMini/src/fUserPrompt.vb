@@ -31,7 +31,7 @@ Partial Public Class fUserPrompt
             For i = 0 To um.EditorControlCount - 1
                 ' In EndEdit mode an editor such as UserEnteredList commits during validation
                 ' and can hold focus when the commit fails.
-                um(i).EndEditMode = SQLDesigner.Engine.Common.EndEditModes.EndEdit
+                um(i).EndEditMode = SQLDesigner.Engine.Common.EndEditModes.OnValidating
                 ' These handlers are removed again in the Closing handler.
                 AddHandler um(i).ValidationError, AddressOf ValidationError
             Next
@@ -127,7 +127,7 @@ Partial Public Class fUserPrompt
             If TypeOf Conditions.ChildCondition(i) Is cCondition Then
                 c = CType(Conditions.ChildCondition(i), cCondition)
 
-                If c.ValueSourceType = SQLDesigner.Engine.Common.ValueSourceTypes.UserEntered Then
+                If c.ValueSourceType = SQLDesigner.Engine.Common.ValueSourceTypes.UserPrompt Then
 
                     'Lazy programming
                     If Len(c.ValueSourceTitle) = 0 Then

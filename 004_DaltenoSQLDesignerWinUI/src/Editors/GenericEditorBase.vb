@@ -54,7 +54,7 @@ Namespace Editors
 
 		End Sub
 
-		Public Overridable Property OriginalValue As Object Implements Engine.Common.ICustomEditor.OriginalValue
+		Public Overridable Property OriginalValue As Object
 			Get
 				Return (_originalValue)
 			End Get
@@ -64,7 +64,7 @@ Namespace Editors
 		End Property
 
 		'Indicates value of the editor (as string)
-		Public Overridable Property Value As String Implements Engine.Common.ICustomEditor.Value
+		Public Overridable Property Value As String
 			Get
 				Throw New NotSupportedException("This editor does not support single entry mode.")
 			End Get
@@ -74,7 +74,7 @@ Namespace Editors
 		End Property
 
 		'Indicates value of the editor (as array of strings)
-		Public Overridable Property ValueArray As String() Implements Engine.Common.ICustomEditor.ValueArray
+		Public Overridable Property ValueArray As String()
 			Get
 				Throw New NotSupportedException("This editor does not support list mode.")
 			End Get
@@ -112,7 +112,7 @@ Namespace Editors
 			End Set
 		End Property
 
-		Public Overridable Function HasValueChanged() As Boolean Implements Engine.Common.ICustomEditor.HasValueChanged
+		Public Overridable Function HasValueChanged() As Boolean
 
 			If (ConditionIndex = -1) Then
 
@@ -268,7 +268,7 @@ Namespace Editors
 
 		Protected Overrides Sub OnValidating(e As System.ComponentModel.CancelEventArgs)
 
-			If (_endeditMode = EndEditModes.OnValidation) AndAlso (Me.ContainsFocus = False) Then
+			If (_endeditMode = EndEditModes.OnValidating) AndAlso (Me.ContainsFocus = False) Then
 
 				If Not EndEdit() Then
 					e.Cancel = True

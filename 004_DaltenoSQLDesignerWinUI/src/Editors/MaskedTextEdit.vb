@@ -182,7 +182,13 @@ Namespace Editors
 				Return (_condition)
 			End Get
 			Set(Value As cCondition)
-				Throw New NotImplementedException("not done yet")
+				' ConditionIndex must be set before Condition, as for TextBoxEditor. The mask is kept
+				' under the empty key of the field's MaskProp element.
+				_condition = Value
+				Mask = Value.ComparisonField.ValueEditorData.PropElement(Dalteno.SQLDesigner.Engine.Schema.cValueEditorData.PropElementType.MaskProp, "").PropValue
+				' An empty value keeps the mask's placeholders, which UnformatedText needs.
+				If Value.ConditionValue(_conditionIndex).Length > 0 Then Text = Value.ConditionValue(_conditionIndex)
+				_originalValue = UnformatedText
 			End Set
 		End Property
 
@@ -211,7 +217,7 @@ Namespace Editors
 		End Sub
 
 		Protected Overrides Sub OnValidating(e As System.ComponentModel.CancelEventArgs)
-			If (_endEditMode = EndEditModes.OnValidation) Then
+			If (_endEditMode = EndEditModes.OnValidating) Then
 				If Not EndEdit() Then
 					e.Cancel = True
 				End If

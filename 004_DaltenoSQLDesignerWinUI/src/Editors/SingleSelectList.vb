@@ -39,11 +39,11 @@ Public Class SingleSelectList
 			_condition = Value
 			' ConditionIndex has to be set before Condition, because the index is read here. A
 			' Nothing condition throws before the Try is reached.
-			_originalText = _condition.Item(_conditionIndex)
+			_originalText = _condition.ConditionValue(_conditionIndex)
 			' Any error from selecting a value that is not in the list is ignored, and the current
 			' selection stays.
 			Try
-				Me.SelectedValue = _condition.Item(_conditionIndex)
+				Me.SelectedValue = _condition.ConditionValue(_conditionIndex)
 			Catch
 			End Try
 		End Set
@@ -89,7 +89,7 @@ Public Class SingleSelectList
 	Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
 		'will pass ValidationErrors to the caller 
 
-		If _endEditMode = EndEditModes.OnTabKey Then
+		If _endEditMode = EndEditModes.OnValidating Then
 			' In OnTabKey mode a failed EndEdit cancels validation, so focus stays in the editor.
 			If Not EndEdit() Then
 				e.Cancel = True
@@ -110,16 +110,16 @@ Public Class SingleSelectList
 			If _originalText <> Me.Text Then
 				Dim flg = Validate(_condition, Me.SelectedValue)
 				If flg.Passed = True Then
-					If _condition.ValueSourceType = ValueSourceTypes.DefinedList Then _
-						_condition.DisplayItem(_conditionIndex) = Me.Text
-					_condition.Item(_conditionIndex) = Me.SelectedValue
+					If _condition.ValueSourceType = ValueSourceTypes.QueryEditor Then _
+						_condition.DisplayConditionValue(_conditionIndex) = Me.Text
+					_condition.ConditionValue(_conditionIndex) = Me.SelectedValue
 					_condition.EditorDisplayText = {Me.Text}
 				Else
 					' A failed check with nothing selected clears the stored display and
 					' arguments, and the edit still finishes.
 					If Me.SelectedValue Is Nothing Then
-						If _condition.ValueSourceType = ValueSourceTypes.DefinedList Then _
-							_condition.DisplayItem(_conditionIndex) = ""
+						If _condition.ValueSourceType = ValueSourceTypes.QueryEditor Then _
+							_condition.DisplayConditionValue(_conditionIndex) = ""
 						_condition.CustomArguments = Nothing
 						_condition.EditorDisplayText = {""}
 					Else

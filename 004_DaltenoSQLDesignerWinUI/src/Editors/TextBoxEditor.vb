@@ -79,11 +79,11 @@ Namespace Editors
         End Property
 
         Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
-            If _endEditMode = EndEditModes.LostFocus Then EndEdit()
+            If _endEditMode = EndEditModes.OnLostFocus Then EndEdit()
         End Sub
 
         Protected Overrides Sub OnValidating(ByVal e As CancelEventArgs)
-            If _endEditMode = EndEditModes.ValidatingEvent Then
+            If _endEditMode = EndEditModes.OnValidating Then
                 ' Cancelling keeps focus in the editor until the value passes validation.
                 If EndEdit() = False Then e.Cancel = True
             End If
@@ -95,7 +95,7 @@ Namespace Editors
         ''' validation fails or a call is already in progress, which the flag detects when
         ''' EditFinished handlers re-enter.
         ''' </summary>
-        Public Function EndEdit() As Boolean
+        Public Function EndEdit() As Boolean Implements ICustomEditor.EndEdit
 
             'the change caused a DevEx error in DevEx2010, if 2 of these editors were open (without editing, they shouldn't have been open, and there was only one failed validation)
             'this caused a nasty recursive loop in RaiseEvent EditFinished, and would cause a lot of validation popups etc.
@@ -125,7 +125,7 @@ Namespace Editors
             End If
             Return False
         End Function
-        Public Sub CancelEdit() 'we've got original text stored, so no extra code needed to reset value
+        Public Sub CancelEdit() Implements ICustomEditor.CancelEdit 'we've got original text stored, so no extra code needed to reset value
             ' The condition is never written here, so it keeps its previous value.
             If Not _editorFinished Then
                 _editorFinished = True

@@ -72,11 +72,11 @@ Namespace Editors
         End Property
 
         Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
-            If _endEditMode = EndEditModes.LostFocus Then EndEdit()
+            If _endEditMode = EndEditModes.OnLostFocus Then EndEdit()
         End Sub
 
         Protected Overrides Sub OnValidating(ByVal e As CancelEventArgs)
-            If _endEditMode = EndEditModes.ValidatingEvent Then
+            If _endEditMode = EndEditModes.OnValidating Then
                 If EndEdit() = False Then e.Cancel = True
             End If
         End Sub
@@ -86,7 +86,7 @@ Namespace Editors
         End Sub
 
 
-        Public Function EndEdit() As Boolean
+        Public Function EndEdit() As Boolean Implements ICustomEditor.EndEdit
             ' While the drop-down is shown, nothing is committed and False is returned. Focus
             ' moving into the popup therefore doesn't end the edit, and in Validating mode
             ' validation is cancelled.
@@ -100,7 +100,7 @@ Namespace Editors
                 Return False
             End If
         End Function
-        Public Sub CancelEdit()
+        Public Sub CancelEdit() Implements ICustomEditor.CancelEdit
             ' The condition is not written, so it keeps its values; only EditFinished is raised.
             If Not _editorFinished Then
                 _editorFinished = True

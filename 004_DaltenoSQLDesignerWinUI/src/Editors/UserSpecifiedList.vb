@@ -201,7 +201,7 @@ Namespace Editors
         Private _GridVScrollBar As VScrollBar
         Private _GridHScrollBar As HScrollBar
 
-        Public Event ValidationError(ByVal sender As Common.ICustomEditor, ByVal Message As String)
+        Public Event ValidationError(ByVal sender As Engine.Common.ICustomEditor, ByVal Message As String)
 
 
         Public Sub New()
@@ -353,7 +353,7 @@ Namespace Editors
                     Return True
                 End If
 
-                Dim vr As Common.ValidationResult = Common.Validate(CType(PopupEditor, Common.ICustomEditor).Condition, DataGrid1(row, 0).ToString)
+                Dim vr As Engine.Common.ValidationResult = Engine.Common.Validate(CType(PopupEditor, Engine.Common.ICustomEditor).Condition, DataGrid1(row, 0).ToString)
                 If vr.Passed Then
                     If vr.NewValue IsNot Nothing Then
                         ' The condition check may return a normalised form of the text, which

@@ -71,13 +71,13 @@ Public Class MultiSelectListEditor
     End Property
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
-        If _endEditMode = Dalteno.SQLDesigner.Engine.Common.EndEditModes.OnFocusLost Then EndEdit()
+        If _endEditMode = Dalteno.SQLDesigner.Engine.Common.EndEditModes.OnLostFocus Then EndEdit()
     End Sub
     ''' <summary>
     ''' A failed commit cancels validation, so focus stays in the editor.
     ''' </summary>
     Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
-        If _endEditMode = Dalteno.SQLDesigner.Engine.Common.EndEditModes.OnValidate Then
+        If _endEditMode = Dalteno.SQLDesigner.Engine.Common.EndEditModes.OnValidating Then
             If EndEdit() = False Then
                 e.Cancel = True
             End If
@@ -95,7 +95,7 @@ Public Class MultiSelectListEditor
                 _condition.ConditionValues = Value
                 ' The summary text is refreshed only when the query is not executing. Three values
                 ' give "3 Items".
-                If Not _condition.MyParent.Query.QueryIsExecuting Then
+                If Not _condition.Parent.Query.QueryIsExecuting Then
                     If Value Is Nothing OrElse CType(Value, String()).Length = 0 Then
                         _condition.DisplayConditionValues = Nothing
                     Else

@@ -11,7 +11,7 @@ Namespace Editors
 
 
         Public Event EditFinished(ByVal sender As Dalteno.SQLDesigner.Engine.Common.ICustomEditor) Implements Dalteno.SQLDesigner.Engine.Common.ICustomEditor.EditFinished
-        Public Event ValidationError(ByVal sender As Dalteno.SQLDesigner.Engine.Common.ICustomEditor, ByVal e As Dalteno.SQLDesigner.Engine.Common.ValidationErrorEventArgs) Implements Dalteno.SQLDesigner.Engine.Common.ICustomEditor.ValidationError
+        Public Event ValidationError(ByVal sender As Dalteno.SQLDesigner.Engine.Common.ICustomEditor, ByVal Message As String) Implements Dalteno.SQLDesigner.Engine.Common.ICustomEditor.ValidationError
 
         Private _endEditMode As Dalteno.SQLDesigner.Engine.Common.EndEditModes
         Private _conditionIndex As Integer
@@ -39,8 +39,8 @@ Namespace Editors
                 _condition = Value
                 ' Captions come from the field's static "TrueDisp" and "FalseDisp" properties. A
                 ' missing or empty caption falls back to "True" or "False".
-                _TrueDisp = _condition.ComparisonField.ValueEditorData.PropElement(Dalteno.SQLDesigner.Engine.Schema.cValueEditorData.PropElementType.Static, "TrueDisp").PropValue
-                _FalseDisp = _condition.ComparisonField.ValueEditorData.PropElement(Dalteno.SQLDesigner.Engine.Schema.cValueEditorData.PropElementType.Static, "FalseDisp").PropValue
+                _TrueDisp = _condition.ComparisonField.ValueEditorData.PropElement(Dalteno.SQLDesigner.Engine.Schema.cValueEditorData.PropElementType.FieldProp, "TrueDisp").PropValue
+                _FalseDisp = _condition.ComparisonField.ValueEditorData.PropElement(Dalteno.SQLDesigner.Engine.Schema.cValueEditorData.PropElementType.FieldProp, "FalseDisp").PropValue
                 If _TrueDisp Is Nothing OrElse _TrueDisp.Length = 0 Then
                     _TrueDisp = "True"
                 End If
@@ -113,14 +113,14 @@ Namespace Editors
         Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
             ' ContainsFocus stops the edit from ending while focus is still inside the control,
             ' such as its dropdown.
-            If Not ContainsFocus AndAlso _endEditMode = Dalteno.SQLDesigner.Engine.Common.EndEditModes.OnLeave Then
+            If Not ContainsFocus AndAlso _endEditMode = Dalteno.SQLDesigner.Engine.Common.EndEditModes.OnLostFocus Then
                 EndEdit()
             End If
         End Sub
 
         Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
             ' Cancelling validation keeps focus here when EndEdit returns False.
-            If _endEditMode = Dalteno.SQLDesigner.Engine.Common.EndEditModes.OnValidation AndAlso Not EndEdit() Then
+            If _endEditMode = Dalteno.SQLDesigner.Engine.Common.EndEditModes.OnValidating AndAlso Not EndEdit() Then
                 e.Cancel = True
             End If
         End Sub

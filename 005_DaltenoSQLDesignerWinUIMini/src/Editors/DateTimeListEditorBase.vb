@@ -109,11 +109,11 @@ Namespace Editors
 
 
         Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
-            If Me._endEditMode = Common.EndEditModes.LostFocus Then Me.EndEdit()
+            If Me._endEditMode = Common.EndEditModes.OnLostFocus Then Me.EndEdit()
         End Sub
 
         Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
-            If Me._endEditMode = Common.EndEditModes.Validate Then
+            If Me._endEditMode = Common.EndEditModes.OnValidating Then
                 If Me.EndEdit() = False Then
                     e.Cancel = True
                 End If

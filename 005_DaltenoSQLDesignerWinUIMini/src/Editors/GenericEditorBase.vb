@@ -232,7 +232,7 @@ Namespace Editors
         ''' it takes focus.
         ''' </summary>
         Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
-            If Me._preventCloseOnLostFocus = False AndAlso Me._endeditMode = Engine.Common.EndEditModes.LostFocus _
+            If Me._preventCloseOnLostFocus = False AndAlso Me._endeditMode = Engine.Common.EndEditModes.OnLostFocus _
                     AndAlso Me.ContainsFocus = False Then
                     'The container doesn't contain the focus because the newly focused control was not assigned
                     'to it.  End edit here in the case where the customer assigns the new focus to a parent
@@ -244,7 +244,7 @@ Namespace Editors
         End Sub
 
         Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
-            If Me._endeditMode = Engine.Common.EndEditModes.Validate AndAlso Me.ContainsFocus = False Then
+            If Me._endeditMode = Engine.Common.EndEditModes.OnValidating AndAlso Me.ContainsFocus = False Then
                 'The container's focus is lost, assuming the newly focused control is not a child
                 If Me.EndEdit() = False Then
                     e.Cancel = True

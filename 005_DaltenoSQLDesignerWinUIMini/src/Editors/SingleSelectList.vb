@@ -77,7 +77,7 @@ Public Class SingleSelectList
 
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
-        If Me._endEditMode = EndEditModes.LostFocus Then
+        If Me._endEditMode = EndEditModes.OnLostFocus Then
             EndEdit()
         End If
     End Sub
@@ -102,11 +102,11 @@ Public Class SingleSelectList
                 Dim vr As ValidationResult = Dalteno.SQLDesigner.Engine.Common.Validate(Me._condition, Me.SelectedValue)
                 If vr.Passed Then
                     ' For StaticDiplayMember the shown text is kept next to the stored value.
-                    If _condition.ValueSourceType = ValueSourceTypes.StaticDiplayMember Then
+                    If _condition.ValueSourceType = ValueSourceTypes.QueryEditor Then
                         _condition.DisplayConditionValue(_conditionIndex) = Me.Text
                     End If
                     Me._condition.ConditionValue(Me._conditionIndex) = Me.SelectedValue
-                    If _condition.ValueSourceType = ValueSourceTypes.StaticDiplayMember Then
+                    If _condition.ValueSourceType = ValueSourceTypes.QueryEditor Then
                         _condition.EditorDisplayText = New String() {Me.Text}
                     End If
                 Else

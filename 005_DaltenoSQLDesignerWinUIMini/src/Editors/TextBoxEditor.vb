@@ -71,7 +71,7 @@ Public Class TextBoxEditor
 
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
-        If Me._endEditMode = EndEditModes.LostFocus Then
+        If Me._endEditMode = EndEditModes.OnLostFocus Then
             EndEdit()
         End If
     End Sub

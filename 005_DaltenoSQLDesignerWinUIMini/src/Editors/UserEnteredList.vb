@@ -95,7 +95,7 @@ Namespace Editors
 
             ' Only mode None commits on focus loss. In EndEdit mode the commit happens in
             ' OnValidating instead, where a failed commit can cancel the focus change.
-            If EndEditMode = EndEditModes.None Then
+            If EndEditMode = EndEditModes.OnLostFocus Then
                 EndEdit()
             End If
 
@@ -103,7 +103,7 @@ Namespace Editors
 
         Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
 
-            If EndEditMode = EndEditModes.EndEdit Then
+            If EndEditMode = EndEditModes.OnValidating Then
                 If Not EndEdit() Then
                     e.Cancel = True
                 End If

@@ -1,0 +1,120 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Dalteno.SQLDesigner.Engine.Common
+Imports Dalteno.SQLDesigner.Engine.Query
+Imports Dalteno.SQLDesigner.Engine.Schema
+Imports Dalteno.SQLDesigner.WinUI
+Imports Xunit
+
+<Collection("Engine")>
+Public Class WinUITests
+
+    <Fact>
+    Public Sub EveryPublicFormAndControlConstructs()
+        Dim failures As New List(Of String)
+        For Each t As Type In GetType(uQueryPanel).Assembly.GetExportedTypes()
+            If t.IsAbstract OrElse Not GetType(Control).IsAssignableFrom(t) OrElse t.GetConstructor(Type.EmptyTypes) Is Nothing Then Continue For
+            Try
+                CType(Activator.CreateInstance(t), Control).Dispose()
+            Catch ex As Exception
+                failures.Add(t.FullName & ": " & ex.GetBaseException.Message)
+            End Try
+        Next
+        Assert.Empty(failures)
+    End Sub
+
+    Private Shared Function BoundQuery(ByVal schema As cSchema, ByRef criteria As uQueryPanel) As cQuery
+        criteria = New uQueryPanel With {.PanelMode = PanelModes.Criteria}
+        Dim returnSet As New uQueryPanel With {.PanelMode = PanelModes.ReturnSet}
+        Dim query As New cQuery(schema)
+        query.CriteriaGUI = criteria
+        query.ReturnSetGUI = returnSet
+        Return query
+    End Function
+
+    <Fact>
+    Public Sub PanelsShowARowPerConditionAndReturnField()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim criteria As uQueryPanel = Nothing
+        Dim query As cQuery = BoundQuery(EngineTests.NewSampleSchema(), criteria)
+        Dim rf As cReturnField = query.ReturnFields.NewReturnField()
+        query.ReturnFields.Add(rf)
+        rf.FieldName = "Orders.Amount"
+        query.WhereConditions.NewCondition().ComparisonField = query.Schema.FindFieldByName("Customers.Full Name", False)
+        query.WhereConditions.NewCondition().ComparisonField = query.Schema.FindFieldByName("Orders.Amount", False)
+
+        Assert.Equal(2, CType(query.WhereConditions.UIObject, uGroupBase).Rows.Count)
+        Assert.Equal(1, CType(query.ReturnFields.UIObject, uGroupBase).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ValuesEnteredThroughTheChosenEditorsEndInTheSQL()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim ds As New DataSet("Sample")
+        Dim orders As DataTable = ds.Tables.Add("Orders")
+        orders.Columns.Add("Customer", GetType(String))
+        orders.Columns.Add("Placed", GetType(Date))
+        orders.Columns.Add("Region", GetType(String))
+        cSchema.GlobalSettingsFilePath = EngineTests.GlobalSettingsFile
+        Dim criteria As uQueryPanel = Nothing
+        Dim query As cQuery = BoundQuery(New cSchema(ds, Nothing), criteria)
+        Dim rf As cReturnField = query.ReturnFields.NewReturnField()
+        query.ReturnFields.Add(rf)
+        rf.FieldName = "Orders.Customer"
+
+        Dim text As cCondition = NewCondition(query, "Orders.Customer", "equals")
+        Dim textEditor As Control = OpenEditor(criteria, text)
+        Assert.IsType(Of Editors.TextBoxEditor)(textEditor)
+        textEditor.Text = "Smith"
+        Assert.True(CType(textEditor, ICustomEditor).EndEdit())
+
+        Dim placed As cCondition = NewCondition(query, "Orders.Placed", "greater than")
+        Dim dateEditor As Control = OpenEditor(criteria, placed)
+        Assert.IsType(Of Editors.DateEditor)(dateEditor)
+        CType(dateEditor, DateTimePicker).Value = New Date(2024, 3, 5)
+        Assert.True(CType(dateEditor, ICustomEditor).EndEdit())
+
+        Dim region As cCondition = NewCondition(query, "Orders.Region", "in list")
+        Dim listEditor As Control = OpenEditor(criteria, region)
+        Assert.IsType(Of Editors.UserEnteredList)(listEditor)
+        CType(listEditor, Editors.UserEnteredList).Value = New String() {"North", "West"}
+        Assert.True(CType(listEditor, ICustomEditor).EndEdit())
+
+        Dim sql As String = query.SQL()
+        Assert.Contains("Orders.Customer = 'Smith'", sql)
+        Assert.Contains("Orders.Placed > '2024-03-05'", sql)
+        Assert.Matches("Orders.Region IN\s+\(\s*'North', 'West'\s*\)", sql)
+    End Sub
+
+    ''' <summary>Clicks the condition's first value link, as a user does, and returns the editor it opens.</summary>
+    Private Shared Function OpenEditor(ByVal criteria As uQueryPanel, ByVal cnd As cCondition) As Control
+        Dim row As uCriteriaRow = CType(cnd.UIObject, uCriteriaRow)
+        Dim link As LinkLabel = row.GetReferenceToFirstValueLabel()
+        criteria.ActivateEditor(row, link, False)
+        Return link.Parent.Controls.OfType(Of ICustomEditor).Cast(Of Control).Single()
+    End Function
+
+    Private Shared Function NewCondition(ByVal query As cQuery, ByVal field As String, ByVal comparison As String) As cCondition
+        Dim cnd As cCondition = query.WhereConditions.NewCondition()
+        cnd.ComparisonField = query.Schema.FindFieldByName(field, False)
+        cnd.ComparisonTypeName = comparison
+        Return cnd
+    End Function
+
+    <Fact>
+    Public Sub PropertyGridShowsAndChangesASchemaField()
+        Dim schema As cSchema = EngineTests.NewSampleSchema()
+        Dim field As cField = schema.FindFieldByName("Customers.Full Name", False)
+        Dim bag As New cSchemaPropertyBag
+        bag.ActiveEngineObject = field
+        Dim grid As New PropertyGrid With {.SelectedObject = bag.FieldProperties}
+        Dim props As System.ComponentModel.PropertyDescriptorCollection = System.ComponentModel.TypeDescriptor.GetProperties(grid.SelectedObject)
+
+        Assert.Equal("Full Name", props("FieldName").GetValue(grid.SelectedObject))
+        Assert.Equal("Field Name", props("FieldName").DisplayName)
+        Assert.True(props("FieldDataType").IsReadOnly)
+        props("FieldDisplayName").SetValue(grid.SelectedObject, "Customer name")
+        Assert.Equal("Customer name", field.DisplayName)
+    End Sub
+
+End Class
