@@ -149,7 +149,7 @@ Namespace Editors.PopupControl
         End Property
 
 
-        Public ReadOnly Property DisplayValue() As String Implements Dalteno.SQLDesigner.Engine.Common.ICustomEditorHasDataSource.DisplayValue
+        Public ReadOnly Property DisplayValue() As String
             Get
                 If Me._popup Is Nothing Then
                     Return Nothing
