@@ -12,7 +12,7 @@ Public Class DefaultSetup
         Parent.cas.SetSetting("DataDirectory", Parent.DataDir)
         Parent.DBName = "WestWind2000.mdb"
         Parent.cas.SetSetting("DatabaseName", Parent.DBName)
-        Parent.DBType = DatabaseEngineTypes.Access
+        Parent.DBType = DatabaseEngineTypes.MSAccessDatabase
         ' The enum is stored as its integer text, so reading it back needs a conversion to the
         ' number.
         Parent.cas.SetSetting("DatabaseType", Convert.ToString(Convert.ToInt32(Parent.DBType)))

@@ -159,7 +159,7 @@ Public Class SampleTextboxEditor
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
         ' If editor is set to lose focus, close it.
         If Me._preventCloseOnLostFocus = False Then
-            If Me._endEditMode = EndEditModes.EndOnLostFocus Then
+            If Me._endEditMode = EndEditModes.OnLostFocus Then
                 Me.EndEdit()
             End If
         End If
@@ -168,7 +168,7 @@ Public Class SampleTextboxEditor
 
     Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
         ' A failed EndEdit cancels validation, which keeps focus in this editor.
-        If Me._endEditMode = EndEditModes.EndOnValidating Then
+        If Me._endEditMode = EndEditModes.OnValidating Then
             If Me.EndEdit() = False Then
                 e.Cancel = True
             End If

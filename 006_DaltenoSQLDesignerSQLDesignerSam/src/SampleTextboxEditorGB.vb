@@ -1,5 +1,4 @@
 Imports Dalteno.SQLDesigner.WinUI.Editors
-Imports Dalteno.SQLDesigner.WinUI.Classes
 Imports Dalteno.SQLDesigner.Engine.Query
 
 ''' <summary>

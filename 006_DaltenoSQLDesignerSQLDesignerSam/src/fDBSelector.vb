@@ -108,13 +108,13 @@ Partial Public Class fDBSelector
         txt_DBCS_ConnString.Text = cas.GetSetting("ConnectionString")
 
         'Show the full form view when starting in ODBC Generic mode
-        FormModeMore = (__initialDatabaseType = Engine.Common.DatabaseEngineTypes.ODBCGeneric)
+        FormModeMore = (__initialDatabaseType = Engine.Common.DatabaseEngineTypes.CustomDatabase)
     End Sub
 
     Private Sub cbo_DBMSType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbo_DBMSType.SelectedIndexChanged
         ' In ODBC mode cSchema is left untouched, so the user's edits in the panel are only
         ' written on an OK close.
-        If cbo_DBMSType.SelectedIndex = Engine.Common.DatabaseEngineTypes.ODBCGeneric Then
+        If cbo_DBMSType.SelectedIndex = Engine.Common.DatabaseEngineTypes.CustomDatabase Then
             'Turn 'More' on for ODBC Mode
             FormModeMore = True
             pnl_Properties.Enabled = True
@@ -166,7 +166,7 @@ Partial Public Class fDBSelector
                     WinUI.UISettings.SetSetting("DatabaseConnection", txt_DBCS_ConnString.Text)
                 End If
                 'Store db properties
-                If cbo_DBMSType.SelectedIndex = Engine.Common.DatabaseEngineTypes.ODBCGeneric Then
+                If cbo_DBMSType.SelectedIndex = Engine.Common.DatabaseEngineTypes.CustomDatabase Then
                     'ODBCGeneric db's properties
                     'Warning: the DatabaseEngineType::Properties settings reside in the "Client" application's cAppsettings
                     SaveDatabasePropertiesFromUI()

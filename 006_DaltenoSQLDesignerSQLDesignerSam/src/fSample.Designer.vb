@@ -133,12 +133,12 @@ Partial Class fSample
         Me.qp_ReturnSet.GroupColor1 = System.Drawing.SystemColors.Control
         Me.qp_ReturnSet.GroupColor2 = System.Drawing.SystemColors.ControlLight
         Me.qp_ReturnSet.GroupColor3 = System.Drawing.SystemColors.ControlLightLight
-        Me.HelpInfo.SetHelpMode(Me.qp_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.qp_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.qp_ReturnSet, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.qp_ReturnSet, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
-        Me.HelpInfo.SetHelpNavigator(Me.qp_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.TopicId)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.qp_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.qp_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpNavigator(Me.qp_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Context)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.qp_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.qp_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.qp_ReturnSet, CType(3, Long))
         Me.qp_ReturnSet.InvalidColor = System.Drawing.Color.PeachPuff
         Me.qp_ReturnSet.Location = New System.Drawing.Point(0, 16)
@@ -161,12 +161,12 @@ Partial Class fSample
         Me.grp_QueryDefinition.Controls.Add(Me.pnl_Q1)
         Me.grp_QueryDefinition.Controls.Add(Me.llbl_QuerySchema)
         Me.grp_QueryDefinition.Controls.Add(Me.pnl_Q3)
-        Me.HelpInfo.SetHelpMode(Me.grp_QueryDefinition, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.grp_QueryDefinition, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.grp_QueryDefinition, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.grp_QueryDefinition, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.grp_QueryDefinition, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.grp_QueryDefinition, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.grp_QueryDefinition, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.grp_QueryDefinition, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.grp_QueryDefinition, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.grp_QueryDefinition, CType(1, Long))
         Me.grp_QueryDefinition.Location = New System.Drawing.Point(248, 4)
         Me.grp_QueryDefinition.Name = "grp_QueryDefinition"
@@ -179,12 +179,12 @@ Partial Class fSample
         '
         Me.split_QueryPanels.BackColor = System.Drawing.SystemColors.Highlight
         Me.split_QueryPanels.Dock = System.Windows.Forms.DockStyle.Top
-        Me.HelpInfo.SetHelpMode(Me.split_QueryPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.split_QueryPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.split_QueryPanels, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.split_QueryPanels, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.split_QueryPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.split_QueryPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.split_QueryPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.split_QueryPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.split_QueryPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.split_QueryPanels, CType(1, Long))
         Me.split_QueryPanels.Location = New System.Drawing.Point(3, 224)
         Me.split_QueryPanels.MinExtra = 120
@@ -199,12 +199,12 @@ Partial Class fSample
         Me.pnl_Q2.Controls.Add(Me.qp_Criteria)
         Me.pnl_Q2.Controls.Add(Me.lbl_Criteria)
         Me.pnl_Q2.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.HelpInfo.SetHelpMode(Me.pnl_Q2, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.pnl_Q2, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.pnl_Q2, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.pnl_Q2, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.pnl_Q2, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.pnl_Q2, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.pnl_Q2, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.pnl_Q2, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.pnl_Q2, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.pnl_Q2, CType(1, Long))
         Me.pnl_Q2.Location = New System.Drawing.Point(3, 224)
         Me.pnl_Q2.Name = "pnl_Q2"
@@ -220,12 +220,12 @@ Partial Class fSample
         Me.qp_Criteria.GroupColor1 = System.Drawing.SystemColors.Control
         Me.qp_Criteria.GroupColor2 = System.Drawing.SystemColors.ControlLight
         Me.qp_Criteria.GroupColor3 = System.Drawing.SystemColors.ControlLightLight
-        Me.HelpInfo.SetHelpMode(Me.qp_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.qp_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.qp_Criteria, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.qp_Criteria, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
-        Me.HelpInfo.SetHelpNavigator(Me.qp_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.TopicId)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.qp_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.qp_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpNavigator(Me.qp_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Context)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.qp_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.qp_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.qp_Criteria, CType(4, Long))
         Me.qp_Criteria.InvalidColor = System.Drawing.Color.PeachPuff
         Me.qp_Criteria.Location = New System.Drawing.Point(0, 24)
@@ -242,12 +242,12 @@ Partial Class fSample
         '
         Me.lbl_Criteria.Dock = System.Windows.Forms.DockStyle.Top
         Me.lbl_Criteria.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.HelpInfo.SetHelpMode(Me.lbl_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.lbl_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.lbl_Criteria, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.lbl_Criteria, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.lbl_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.lbl_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.lbl_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.lbl_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.lbl_Criteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.lbl_Criteria, CType(1, Long))
         Me.lbl_Criteria.Location = New System.Drawing.Point(0, 0)
         Me.lbl_Criteria.Name = "lbl_Criteria"
@@ -261,12 +261,12 @@ Partial Class fSample
         Me.pnl_Q1.Controls.Add(Me.qp_ReturnSet)
         Me.pnl_Q1.Controls.Add(Me.lbl_ReturnSet)
         Me.pnl_Q1.Dock = System.Windows.Forms.DockStyle.Top
-        Me.HelpInfo.SetHelpMode(Me.pnl_Q1, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.pnl_Q1, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.pnl_Q1, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.pnl_Q1, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.pnl_Q1, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.pnl_Q1, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.pnl_Q1, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.pnl_Q1, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.pnl_Q1, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.pnl_Q1, CType(1, Long))
         Me.pnl_Q1.Location = New System.Drawing.Point(3, 36)
         Me.pnl_Q1.Name = "pnl_Q1"
@@ -277,12 +277,12 @@ Partial Class fSample
         '
         Me.lbl_ReturnSet.Dock = System.Windows.Forms.DockStyle.Top
         Me.lbl_ReturnSet.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.HelpInfo.SetHelpMode(Me.lbl_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.lbl_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.lbl_ReturnSet, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.lbl_ReturnSet, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.lbl_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.lbl_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.lbl_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.lbl_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.lbl_ReturnSet, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.lbl_ReturnSet, CType(1, Long))
         Me.lbl_ReturnSet.Location = New System.Drawing.Point(0, 0)
         Me.lbl_ReturnSet.Name = "lbl_ReturnSet"
@@ -293,12 +293,12 @@ Partial Class fSample
         'llbl_QuerySchema
         '
         Me.llbl_QuerySchema.Dock = System.Windows.Forms.DockStyle.Top
-        Me.HelpInfo.SetHelpMode(Me.llbl_QuerySchema, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.llbl_QuerySchema, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.llbl_QuerySchema, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.llbl_QuerySchema, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
-        Me.HelpInfo.SetHelpNavigator(Me.llbl_QuerySchema, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.IndexId)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.llbl_QuerySchema, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.llbl_QuerySchema, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpNavigator(Me.llbl_QuerySchema, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.llbl_QuerySchema, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.llbl_QuerySchema, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.llbl_QuerySchema, CType(2, Long))
         Me.llbl_QuerySchema.LinkArea = New System.Windows.Forms.LinkArea(0, 0)
         Me.llbl_QuerySchema.Location = New System.Drawing.Point(3, 16)
@@ -316,12 +316,12 @@ Partial Class fSample
         Me.pnl_Q3.Controls.Add(Me.btn_QuerySaveAs)
         Me.pnl_Q3.Controls.Add(Me.lbl_FieldDescription)
         Me.pnl_Q3.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.HelpInfo.SetHelpMode(Me.pnl_Q3, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.pnl_Q3, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.pnl_Q3, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.pnl_Q3, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.pnl_Q3, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.pnl_Q3, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.pnl_Q3, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.pnl_Q3, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.pnl_Q3, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.pnl_Q3, CType(1, Long))
         Me.pnl_Q3.Location = New System.Drawing.Point(3, 436)
         Me.pnl_Q3.Name = "pnl_Q3"
@@ -331,12 +331,12 @@ Partial Class fSample
         'btn_RunQuery
         '
         Me.btn_RunQuery.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.HelpInfo.SetHelpMode(Me.btn_RunQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.btn_RunQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.btn_RunQuery, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.btn_RunQuery, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.btn_RunQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_RunQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_RunQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_RunQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_RunQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.btn_RunQuery, CType(1, Long))
         Me.btn_RunQuery.Location = New System.Drawing.Point(328, 36)
         Me.btn_RunQuery.Name = "btn_RunQuery"
@@ -347,12 +347,12 @@ Partial Class fSample
         'btn_ViewSQL
         '
         Me.btn_ViewSQL.Anchor = System.Windows.Forms.AnchorStyles.Bottom
-        Me.HelpInfo.SetHelpMode(Me.btn_ViewSQL, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.btn_ViewSQL, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.btn_ViewSQL, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.btn_ViewSQL, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.btn_ViewSQL, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_ViewSQL, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_ViewSQL, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_ViewSQL, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_ViewSQL, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.btn_ViewSQL, CType(1, Long))
         Me.btn_ViewSQL.Location = New System.Drawing.Point(220, 36)
         Me.btn_ViewSQL.Name = "btn_ViewSQL"
@@ -364,12 +364,12 @@ Partial Class fSample
         '
         Me.btn_QuerySave.Anchor = System.Windows.Forms.AnchorStyles.Bottom
         Me.btn_QuerySave.Enabled = False
-        Me.HelpInfo.SetHelpMode(Me.btn_QuerySave, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.btn_QuerySave, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.btn_QuerySave, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.btn_QuerySave, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.btn_QuerySave, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_QuerySave, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_QuerySave, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_QuerySave, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_QuerySave, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.btn_QuerySave, CType(1, Long))
         Me.btn_QuerySave.Location = New System.Drawing.Point(4, 36)
         Me.btn_QuerySave.Name = "btn_QuerySave"
@@ -381,12 +381,12 @@ Partial Class fSample
         '
         Me.btn_QuerySaveAs.Anchor = System.Windows.Forms.AnchorStyles.Bottom
         Me.btn_QuerySaveAs.Enabled = False
-        Me.HelpInfo.SetHelpMode(Me.btn_QuerySaveAs, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.btn_QuerySaveAs, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.btn_QuerySaveAs, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.btn_QuerySaveAs, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.btn_QuerySaveAs, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_QuerySaveAs, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_QuerySaveAs, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_QuerySaveAs, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_QuerySaveAs, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.btn_QuerySaveAs, CType(1, Long))
         Me.btn_QuerySaveAs.Location = New System.Drawing.Point(112, 36)
         Me.btn_QuerySaveAs.Name = "btn_QuerySaveAs"
@@ -396,12 +396,12 @@ Partial Class fSample
         '
         'lbl_FieldDescription
         '
-        Me.HelpInfo.SetHelpMode(Me.lbl_FieldDescription, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.lbl_FieldDescription, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.lbl_FieldDescription, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.lbl_FieldDescription, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.lbl_FieldDescription, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.lbl_FieldDescription, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.lbl_FieldDescription, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.lbl_FieldDescription, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.lbl_FieldDescription, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.lbl_FieldDescription, CType(1, Long))
         Me.lbl_FieldDescription.Location = New System.Drawing.Point(4, 4)
         Me.lbl_FieldDescription.Name = "lbl_FieldDescription"
@@ -415,12 +415,12 @@ Partial Class fSample
                     Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.grp_Queries.Controls.Add(Me.lst_QueryList)
         Me.grp_Queries.Controls.Add(Me.btn_LoadQuery)
-        Me.HelpInfo.SetHelpMode(Me.grp_Queries, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.grp_Queries, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.grp_Queries, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.grp_Queries, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.grp_Queries, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.grp_Queries, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.grp_Queries, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.grp_Queries, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.grp_Queries, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.grp_Queries, CType(1, Long))
         Me.grp_Queries.Location = New System.Drawing.Point(4, 4)
         Me.grp_Queries.Name = "grp_Queries"
@@ -433,12 +433,12 @@ Partial Class fSample
         '
         Me.lst_QueryList.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.HelpInfo.SetHelpMode(Me.lst_QueryList, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.lst_QueryList, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.lst_QueryList, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.lst_QueryList, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
-        Me.HelpInfo.SetHelpNavigator(Me.lst_QueryList, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.TopicId)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.lst_QueryList, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.lst_QueryList, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpNavigator(Me.lst_QueryList, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Context)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.lst_QueryList, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.lst_QueryList, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.lst_QueryList, CType(1, Long))
         Me.lst_QueryList.IntegralHeight = False
         Me.lst_QueryList.Location = New System.Drawing.Point(4, 20)
@@ -450,12 +450,12 @@ Partial Class fSample
         '
         Me.btn_LoadQuery.Anchor = System.Windows.Forms.AnchorStyles.Bottom
         Me.btn_LoadQuery.Enabled = False
-        Me.HelpInfo.SetHelpMode(Me.btn_LoadQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.btn_LoadQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.btn_LoadQuery, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.btn_LoadQuery, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
-        Me.HelpInfo.SetHelpNavigator(Me.btn_LoadQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.TopicId)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_LoadQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_LoadQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpNavigator(Me.btn_LoadQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Context)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_LoadQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_LoadQuery, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.btn_LoadQuery, CType(1, Long))
         Me.btn_LoadQuery.Location = New System.Drawing.Point(8, 387)
         Me.btn_LoadQuery.Name = "btn_LoadQuery"
@@ -602,12 +602,12 @@ Partial Class fSample
         Me.grp_Options.Controls.Add(Me.btn_UnBindPanels)
         Me.grp_Options.Controls.Add(Me.ckb_FailInvalidCriteria)
         Me.grp_Options.Controls.Add(Me.btn_BindPanels)
-        Me.HelpInfo.SetHelpMode(Me.grp_Options, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.grp_Options, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.grp_Options, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.grp_Options, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.grp_Options, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.grp_Options, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.grp_Options, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.grp_Options, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.grp_Options, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.grp_Options, CType(1, Long))
         Me.grp_Options.Location = New System.Drawing.Point(4, 427)
         Me.grp_Options.Name = "grp_Options"
@@ -619,12 +619,12 @@ Partial Class fSample
         'btn_UnBindPanels
         '
         Me.btn_UnBindPanels.Enabled = False
-        Me.HelpInfo.SetHelpMode(Me.btn_UnBindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.btn_UnBindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.btn_UnBindPanels, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.btn_UnBindPanels, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.btn_UnBindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_UnBindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_UnBindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_UnBindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_UnBindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.btn_UnBindPanels, CType(1, Long))
         Me.btn_UnBindPanels.Location = New System.Drawing.Point(128, 48)
         Me.btn_UnBindPanels.Name = "btn_UnBindPanels"
@@ -634,12 +634,12 @@ Partial Class fSample
         '
         'ckb_FailInvalidCriteria
         '
-        Me.HelpInfo.SetHelpMode(Me.ckb_FailInvalidCriteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.ckb_FailInvalidCriteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.ckb_FailInvalidCriteria, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.ckb_FailInvalidCriteria, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.ckb_FailInvalidCriteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.ckb_FailInvalidCriteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.ckb_FailInvalidCriteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.ckb_FailInvalidCriteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.ckb_FailInvalidCriteria, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.ckb_FailInvalidCriteria, CType(1, Long))
         Me.ckb_FailInvalidCriteria.Location = New System.Drawing.Point(8, 20)
         Me.ckb_FailInvalidCriteria.Name = "ckb_FailInvalidCriteria"
@@ -650,12 +650,12 @@ Partial Class fSample
         'btn_BindPanels
         '
         Me.btn_BindPanels.Enabled = False
-        Me.HelpInfo.SetHelpMode(Me.btn_BindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me.btn_BindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me.btn_BindPanels, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me.btn_BindPanels, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
         Me.HelpInfo.SetHelpNavigator(Me.btn_BindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Index)
-        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_BindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_BindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpOffLineFormat(Me.btn_BindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me.btn_BindPanels, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me.btn_BindPanels, CType(1, Long))
         Me.btn_BindPanels.Location = New System.Drawing.Point(8, 48)
         Me.btn_BindPanels.Name = "btn_BindPanels"
@@ -666,7 +666,7 @@ Partial Class fSample
         'HelpInfo
         '
         Me.HelpInfo.OffLineDefault = "SQLDesigner Developers Guide.chm"
-        Me.HelpInfo.OffLineFormatDefault = Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp
+        Me.HelpInfo.OffLineFormatDefault = Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp
         Me.HelpInfo.OnLineDefault = "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0"
         Me.HelpInfo.OnLineFormatDefault = CType(0, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats)
         '
@@ -677,12 +677,12 @@ Partial Class fSample
         Me.Controls.Add(Me.grp_Options)
         Me.Controls.Add(Me.grp_QueryDefinition)
         Me.Controls.Add(Me.grp_Queries)
-        Me.HelpInfo.SetHelpMode(Me, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.CustomHelp)
+        Me.HelpInfo.SetHelpMode(Me, Dalteno.Components.HelpLib.HelpInfoProvider.HelpModes.OffLineMode)
         Me.HelpInfo.SetHelpNameSpaceOffLine(Me, "SQLDesigner Developers Guide.chm")
         Me.HelpInfo.SetHelpNameSpaceOnLine(Me, "http://help.vendor.example/Support/Developer/SQLDesigner/V1.0")
-        Me.HelpInfo.SetHelpNavigator(Me, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.TopicId)
-        Me.HelpInfo.SetHelpOffLineFormat(Me, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.CustomHelp)
-        Me.HelpInfo.SetHelpOnLineFormat(Me, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.IdNum)
+        Me.HelpInfo.SetHelpNavigator(Me, Dalteno.Components.HelpLib.HelpInfoProvider.HelpContext.Context)
+        Me.HelpInfo.SetHelpOffLineFormat(Me, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.HTMLChmHelp)
+        Me.HelpInfo.SetHelpOnLineFormat(Me, Dalteno.Components.HelpLib.HelpInfoProvider.HelpInfoFormats.WebPageHelp)
         Me.HelpInfo.SetHelpTopicNum(Me, CType(1, Long))
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Menu = Me.mm

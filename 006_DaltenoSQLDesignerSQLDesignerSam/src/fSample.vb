@@ -40,7 +40,7 @@ Public Class fSample
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        AddHandler SchemaMenuItem.SchemaSelected, AddressOf SchemaMenuItem_Click
+        AddHandler SchemaMenuItem.SchemaSelectedEvent, AddressOf SchemaMenuItem_Click
 
     End Sub
 
@@ -110,7 +110,7 @@ Public Class fSample
 
             ' Only the Custom engine reads the individual dialect settings; any other type is
             ' handed to cSchema as it is.
-            If DBType = DatabaseEngineTypes.Custom Then
+            If DBType = DatabaseEngineTypes.CustomDatabase Then
                 LoadCustomDBMSProperties()
             Else
                 cSchema.DatabaseEngineType = DBType
@@ -363,9 +363,9 @@ Public Class fSample
             FormatNum = HelpInfo.GetHelpTopicNum(Me.ActiveControl)
             NavMode = HelpInfo.GetHelpNavigator(Me.ActiveControl)
         Else
-            HelpMode = HelpInfoProvider.HelpModes.CustomHelp
+            HelpMode = HelpInfoProvider.HelpModes.OffLineMode
             FormatNum = _HelpOverride
-            NavMode = HelpInfoProvider.HelpContext.TopicId
+            NavMode = HelpInfoProvider.HelpContext.Context
         End If
 
         ' Bypass locating the help file if we plan to go online !
@@ -374,7 +374,7 @@ Public Class fSample
 
         ' The folder search follows the active control's help mode, not the override, so an
         ' override alone does not start it.
-        If HelpInfo.GetHelpMode(Me.ActiveControl) = HelpInfoProvider.HelpModes.CustomHelp Then
+        If HelpInfo.GetHelpMode(Me.ActiveControl) = HelpInfoProvider.HelpModes.OffLineMode Then
             ' Walks up one folder per pass until the help file is found or the path is a drive
             ' root (3 characters, such as "C:\"). Example: from "C:\Apps\Sample\bin" it tries bin,
             ' then "C:\Apps\Sample", then "C:\Apps", and stops at "C:\".
@@ -384,8 +384,8 @@ Public Class fSample
         End If
 
         ' if WorkingFolder = 'C:\' then we didn't find the help file in the directory structure,
-        ' If HelpInfo.GetHelpMode(Me.ActiveControl) is not 'CustomHelp', then this code will be 
-        ' skipped entirely, so the check for "CustomHelp" is a good way to put in an early error catch.
+        ' If HelpInfo.GetHelpMode(Me.ActiveControl) is not 'OffLineMode', then this code will be 
+        ' skipped entirely, so the check for "OffLineMode" is a good way to put in an early error catch.
 
         If WorkingFolder.Length <= 3 Then
             MessageBox.Show(String.Format("The Help File '{0}' was not found.", HelpInfo.GetHelpNameSpaceOffLine(Me.ActiveControl)), "Help File Not Found", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1079,9 +1079,9 @@ Public Class fSample
         ' For SchemaQuery the definition is SQL text and is run as it is; a failure leaves
         ' OptionsList as Nothing after the error message.
         Select Case e.ValueData.ValueDataType
-            Case ValueDataTypes.SchemaQuery
+            Case ValueDataTypes.QueryResultList
                 e.OptionsList = GetDataView(e.ValueData.ValueDataDefinition)
-            Case ValueDataTypes.Reserved
+            Case ValueDataTypes.DataTableList
                 Select Case e.ValueData.ValueDataDefinition
                     ' Builds ten rows: Key "1" to "10", with Display "Value = 1" to "Value = 10".
                     ' The two column names are returned so the editor can tell the stored key
@@ -1110,7 +1110,7 @@ Public Class fSample
     Public Sub QueryNeedsFunctionList(ByVal Query As cQuery, ByRef e As QueryNeedsFunctionListEventArgs)
 
         Select Case e.Field.FieldDataType
-            Case fieldDataTypes.DateTimeValue
+            Case fieldDataTypes.DateType
                 ' This token is matched in QueryNeedsFunctionResult against a lowercased value, so
                 ' it must stay all lower case.
                 e.FunctionList.Add("decade of 1990", "The 1990's", New String() {"is between", "is not between"}, New String() {"was in", "was not in"})
@@ -1210,74 +1210,4 @@ Public Class fSample
 
 #End Region
 
-End Class
-
-
-
-''' <summary>
-''' Single-value editor registered as "Sample Textbox" in QueryNeedsCustomEditor. SetText and
-''' GetText read and write its one text box, and the list editor uses it as each item's controller.
-''' </summary>
-Public Class SampleTextboxEditor
-    Inherits System.Windows.Forms.UserControl
-
-    ' Windows Form Designer generated code
-#Region " Windows Form Designer generated code "
-
-    Public Sub New()
-        MyBase.New()
-
-        'This call is required by the Windows Form Designer.
-        InitializeComponent()
-
-        'Add any initialization after the InitializeComponent() call
-
-    End Sub
-
-    'UserControl overrides dispose to clean up the component list.
-    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
-        If disposing Then
-            If Not (components Is Nothing) Then
-                components.Dispose()
-            End If
-        End If
-        MyBase.Dispose(disposing)
-    End Sub
-    Friend WithEvents txt_Date As System.Windows.Forms.TextBox
-
-    'Required by the Windows Form Designer
-    Private components As System.ComponentModel.IContainer
-
-    'NOTE: The following procedure is required by the Windows Form Designer
-    'It can be modified using the Windows Form Designer.  
-    'Do not modify it using the code editor.
-    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Me.txt_Date = New System.Windows.Forms.TextBox
-        Me.SuspendLayout()
-        '
-        'txt_Date
-        '
-        Me.txt_Date.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.txt_Date.Name = "txt_Date"
-        Me.txt_Date.Size = New System.Drawing.Size(150, 20)
-        Me.txt_Date.TabIndex = 5
-        '
-        'SampleTextboxEditor
-        '
-        Me.Controls.Add(Me.txt_Date)
-        Me.Name = "SampleTextboxEditor"
-        Me.Size = New System.Drawing.Size(150, 20)
-        Me.ResumeLayout(False)
-
-    End Sub
-
-#End Region
-
-    Public Sub SetText(ByVal Value As String)
-        txt_Date.Text = Value
-    End Sub
-
-    Public Function GetText() As String
-        Return txt_Date.Text
-    End Function
 End Class

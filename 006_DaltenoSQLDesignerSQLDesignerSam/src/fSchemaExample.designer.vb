@@ -268,7 +268,7 @@ Partial Class fSchemaExample
         'FieldView
         '
         Me.FieldView.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.FieldView.FieldViewCategory = Dalteno.SQLDesigner.WinUI.uFieldView.FieldViewCategories.Schema
+        Me.FieldView.FieldViewCategory = Dalteno.SQLDesigner.WinUI.uFieldView.FieldViewCategories.GroupMode
         Me.FieldView.Location = New System.Drawing.Point(0, 0)
         Me.FieldView.Name = "FieldView"
         Me.FieldView.PropertyWindow = Me.PropertyWindow

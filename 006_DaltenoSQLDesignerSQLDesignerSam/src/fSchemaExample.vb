@@ -263,7 +263,7 @@ Public Class fSchemaExample
                             resultTable = Me._schema.ImportTable(resultObject.TableResult)
                             ' The imported table is marked extended and keeps the query GUID as
                             ' its source.
-                            resultTable.TableType = tableTypes.TableTypeExtended
+                            resultTable.TableType = tableTypes.SQLDesignerQuery
                             resultTable.TableSourceSQL = queryGUID
                         End If
                     Catch ex As Exception

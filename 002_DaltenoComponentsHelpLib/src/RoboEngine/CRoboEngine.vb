@@ -42,29 +42,29 @@ Namespace RoboEngine
             objNodeBoth = objNode.SelectSingleNode("Location")
 
             With Me
-                .m_strWindowName = objNode.Attributes.Item("Name").InnerText
+                .m_strWindowName = objNode.Attributes("Name").InnerText
                 ' Only the exact text "0" gives False. Empty or any other text gives True, and the
                 ' style flags below follow the same rule.
-                .m_bUseProp = IIf(objNode.Attributes.Item("UseProp").InnerText = "0", False, True)
-                .m_strHelpURL = objNode.Attributes.Item("URL").InnerText
-                .m_bToolbar = IIf(objNodeSettings.Attributes.Item("Toolbar").InnerText = "0", False, True)
-                .m_bLocation = IIf(objNodeSettings.Attributes.Item("Location").InnerText = "0", False, True)
-                .m_bDirectories = IIf(objNodeSettings.Attributes.Item("Directories").InnerText = "0", False, True)
-                .m_bStatus = IIf(objNodeSettings.Attributes.Item("Status").InnerText = "0", False, True)
-                .m_bScrollbars = IIf(objNodeSettings.Attributes.Item("Scrollbars").InnerText = "0", False, True)
-                .m_bMenubar = IIf(objNodeSettings.Attributes.Item("Menubar").InnerText = "0", False, True)
-                .m_bResizable = IIf(objNodeSettings.Attributes.Item("Resizable").InnerText = "0", False, True)
+                .m_bUseProp = IIf(objNode.Attributes("UseProp").InnerText = "0", False, True)
+                .m_strHelpURL = objNode.Attributes("URL").InnerText
+                .m_bToolbar = IIf(objNodeSettings.Attributes("Toolbar").InnerText = "0", False, True)
+                .m_bLocation = IIf(objNodeSettings.Attributes("Location").InnerText = "0", False, True)
+                .m_bDirectories = IIf(objNodeSettings.Attributes("Directories").InnerText = "0", False, True)
+                .m_bStatus = IIf(objNodeSettings.Attributes("Status").InnerText = "0", False, True)
+                .m_bScrollbars = IIf(objNodeSettings.Attributes("Scrollbars").InnerText = "0", False, True)
+                .m_bMenubar = IIf(objNodeSettings.Attributes("Menubar").InnerText = "0", False, True)
+                .m_bResizable = IIf(objNodeSettings.Attributes("Resizable").InnerText = "0", False, True)
                 ' CInt throws on empty or non-numeric text.
-                .m_nLeft = CInt(objNodeBoth.Attributes.Item("Left").InnerText)
-                .m_nTop = CInt(objNodeBoth.Attributes.Item("Top").InnerText)
-                .m_nWidth = CInt(objNodeBoth.Attributes.Item("Width").InnerText)
-                .m_nHeight = CInt(objNodeBoth.Attributes.Item("Height").InnerText)
+                .m_nLeft = CInt(objNodeBoth.Attributes("Left").InnerText)
+                .m_nTop = CInt(objNodeBoth.Attributes("Top").InnerText)
+                .m_nWidth = CInt(objNodeBoth.Attributes("Width").InnerText)
+                .m_nHeight = CInt(objNodeBoth.Attributes("Height").InnerText)
                 ' Only the exact text "1" gives False. Any other text marks the value as a
                 ' percentage.
-                .m_bLeftPercent = IIf(objNodeBoth.Attributes.Item("LeftType").InnerText = "1", False, True)
-                .m_bTopPercent = IIf(objNodeBoth.Attributes.Item("TopType").InnerText = "1", False, True)
-                .m_bWidthPercent = IIf(objNodeBoth.Attributes.Item("WidthType").InnerText = "1", False, True)
-                .m_bHeightPercent = IIf(objNodeBoth.Attributes.Item("HeightType").InnerText = "1", False, True)
+                .m_bLeftPercent = IIf(objNodeBoth.Attributes("LeftType").InnerText = "1", False, True)
+                .m_bTopPercent = IIf(objNodeBoth.Attributes("TopType").InnerText = "1", False, True)
+                .m_bWidthPercent = IIf(objNodeBoth.Attributes("WidthType").InnerText = "1", False, True)
+                .m_bHeightPercent = IIf(objNodeBoth.Attributes("HeightType").InnerText = "1", False, True)
             End With
 
             Dim bRet As Boolean
@@ -245,10 +245,11 @@ Namespace RoboEngine
                 ' Milliseconds. This keeps an unreachable server from blocking the caller for the
                 ' default 100 seconds.
                 request.Timeout = 2000
-                Dim response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
-                If Not IsNothing(response) And response.StatusCode = 200 Then
-                    bRet = True
-                End If
+                Using response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
+                    If Not IsNothing(response) And response.StatusCode = 200 Then
+                        bRet = True
+                    End If
+                End Using
             Catch
                 bRet = False
             End Try
