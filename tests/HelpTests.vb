@@ -48,13 +48,18 @@ Public Class HelpTests
         Assert.Equal("/opt/help/Guide.chm" & vbTab & "3" & vbTab & "search:", LaunchFor(HelpInfoProvider.HelpContext.Search))
     End Sub
 
-    <Fact>
-    Public Sub RoboEngineSearchesOpensWindowsAndStaysOnline()
+    ''' <summary>A port on 127.0.0.1 that nothing listens on.</summary>
+    Friend Shared Function FreePort() As Integer
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start()
         Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
         probe.Stop()
-        Using server As New RoboHelpServer(port)
+        Return port
+    End Function
+
+    <Fact>
+    Public Sub RoboEngineSearchesOpensWindowsAndStaysOnline()
+        Using server As New RoboHelpServer(FreePort())
             Dim engine As New CRoboEngine
             Assert.True(engine.IsServerOnline(server.Server))
             Assert.True(engine.IsServerOnline(server.Server))
