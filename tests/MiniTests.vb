@@ -8,12 +8,12 @@ Imports Xunit
 <Collection("Engine")>
 Public Class MiniTests
 
-    ''' <summary>Runs the action on the first open form of type T once the modal dialog shows.</summary>
-    Friend Shared Sub WhenShown(Of T As Form)(ByVal action As Action(Of T))
+    ''' <summary>Runs the action on the first open form of type T, other than the type left out, once the modal dialog shows.</summary>
+    Friend Shared Sub WhenShown(Of T As Form)(ByVal action As Action(Of T), Optional ByVal leftOut As Type = Nothing)
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick,
             Sub()
-                Dim f As T = Application.OpenForms.OfType(Of T).FirstOrDefault()
+                Dim f As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(o) o.GetType IsNot leftOut)
                 If f Is Nothing OrElse Not f.Visible Then Exit Sub
                 timer.Stop()
                 action(f)

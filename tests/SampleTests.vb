@@ -1,9 +1,11 @@
+Imports System.Data
 Imports System.IO
 Imports System.Windows.Forms
 Imports Dalteno.SQLDesigner.Engine.Query
 Imports Dalteno.SQLDesigner.Engine.Schema
 Imports Dalteno.SQLDesigner.SQLDesignerSample1
 Imports Dalteno.SQLDesigner.WinUI
+Imports Dalteno.SQLDesigner.Engine.Common
 Imports Xunit
 
 ''' <summary>
@@ -148,6 +150,97 @@ Public Class SampleTests
 
         Assert.Same(loaded, LoadedQuery)
         Assert.Equal(queries, Directory.GetFiles(_main.DataDir, "*.xdq").Length)
+    End Sub
+
+    ' The database jobs run against the sample database on this machine (stubs/sampledb) through
+    ' the OLE DB stand-in.
+    Private Const SampleDatabase As String = "Provider=MySQLProv;Server=127.0.0.1;Database=sqldesigner_sample;User Id=sqldesigner;Password=sqldesigner"
+
+    ''' <summary>File > Select Database > Select Using Connection String, as a user fills it in.</summary>
+    Private Sub SelectDatabase(ByVal connectionString As String)
+        MiniTests.WhenShown(Of fDBSelector)(
+            Sub(f)
+                CType(f.Controls.Find("cbo_DBMSType", True).Single(), ComboBox).SelectedIndex = DatabaseEngineTypes.MySQLDatabase
+                f.Controls.Find("txt_DBCS_ConnString", True).Single().Text = connectionString
+                f.Controls.Find("txt_DBConnStrDataDir", True).Single().Text = _main.DataDir
+                MiniTests.Click(f, "btn_OK")
+            End Sub)
+        _main.Menu.MenuItems.Cast(Of MenuItem).SelectMany(Function(m) m.MenuItems.Cast(Of MenuItem)) _
+            .SelectMany(Function(m) m.MenuItems.Cast(Of MenuItem).Concat({m})).First(Function(m) m.Text.Contains("&Connection String")).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub RunQueryShowsTheRowsTheSqlSelects()
+        SelectDatabase(SampleDatabase)
+        LoadListedQuery("Orders by City")
+        Dim rows As DataView = Nothing
+        MiniTests.WhenShown(Of fQueryResult)(
+            Sub(f)
+                rows = CType(CType(f.Controls.Find("dg", True).Single(), DataGrid).DataSource, DataView)
+                MiniTests.Click(f, "btn_Close")
+            End Sub)
+        Find(Of Button)("btn_RunQuery").PerformClick()
+
+        Assert.Equal({"Thomas Hardy", "Thomas Hardy", "Victoria Ashworth"}, rows.Cast(Of DataRowView).Select(Function(r) CStr(r("Name"))).OrderBy(Function(n) n))
+    End Sub
+
+    <Fact>
+    Public Sub FieldValuesFromSqlComeFromTheDatabase()
+        SelectDatabase(SampleDatabase)
+        LoadListedQuery("Orders by City")
+        Dim city As cField = LoadedQuery.Schema.FindFieldByName("Customers.City", False)
+        city.ValueData.ValueDataType = ValueDataTypes.QueryResultList
+        city.ValueData.ValueDataDefinition = "SELECT DISTINCT City FROM Customers"
+        city.ValueData.ValueDataValueID = "City"
+        city.ValueData.ValueDataValueDisp = "City"
+
+        Dim row As uCriteriaRow = CType(CType(LoadedQuery.WhereConditions.ChildCondition(0), cCondition).UIObject, uCriteriaRow)
+        Dim link As LinkLabel = row.GetReferenceToFirstValueLabel()
+        Find(Of uQueryPanel)("qp_Criteria").ActivateEditor(row, link, False)
+        Dim editor As ComboBox = link.Parent.Controls.OfType(Of Editors.SingleSelectList).Single()
+
+        Assert.Equal({"", "London", "Berlin", "Mexico City"}, editor.Items.Cast(Of Object).Select(Function(i) editor.GetItemText(i)))
+    End Sub
+
+    <Fact>
+    Public Sub DirectConnectionListsAndImportsTheDatabasesTables()
+        Dim designer As New Form
+        Dim panel As New uSchemaPanel
+        designer.Controls.Add(panel)
+        designer.Show()
+        panel.Schema = New cSchema(New DataSet("Imported"), panel)
+        panel.ConnectionStringSet(SampleDatabase, False)
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim tables As String() = Nothing, views As String() = Nothing
+        MiniTests.WhenShown(Of fDBSelect)(
+            Sub(f)
+                Dim tableList As CheckedListBox = CType(f.Controls.Find("ckl_Tables", True).Single(), CheckedListBox)
+                tables = tableList.Items.Cast(Of Object).Select(Function(i) i.ToString).ToArray
+                views = CType(f.Controls.Find("ckl_Views", True).Single(), CheckedListBox).Items.Cast(Of Object).Select(Function(i) i.ToString).ToArray
+                tableList.SetItemChecked(Array.IndexOf(tables, "sqldesigner_sample.Orders"), True)
+                MiniTests.Click(f, "btn_OK")
+            End Sub)
+        panel.AddNewDatabaseObjects()
+        designer.Dispose()
+
+        Assert.Equal({"sqldesigner_sample.Customers", "sqldesigner_sample.Orders"}, tables)
+        Assert.Equal({"sqldesigner_sample.LondonCustomers"}, views)
+        Assert.Equal({"OrderID", "CustomerID", "OrderDate", "Amount"}, panel.Schema.Tables.Cast(Of cTable).Single().Fields.Cast(Of cField).Select(Function(f) f.FieldName))
+    End Sub
+
+    <Fact>
+    Public Sub AWrongConnectionStringGivesTheProgramsMessage()
+        SelectDatabase("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path.Combine(_main.DataDir, "WestWind2000.mdb"))
+        LoadListedQuery("Orders by City")
+        Dim title As String = Nothing
+        MiniTests.WhenShown(Of Form)(
+            Sub(f)
+                title = f.Text
+                f.Close()
+            End Sub, GetType(fSample))
+        Find(Of Button)("btn_RunQuery").PerformClick()
+
+        Assert.Equal("Connection Failed", title)
     End Sub
 
 End Class

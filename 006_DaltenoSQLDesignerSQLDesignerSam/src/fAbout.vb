@@ -15,6 +15,9 @@ Public Class fAbout
     ''' ------------------------------------------------------------------
     Private Sub btn_Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Close.Click
         ' Hide keeps this instance undisposed so it can be shown again.
+        ' Setting DialogResult ends ShowDialog, which enables the owner again; under Mono a bare
+        ' Hide leaves the owner disabled.
+        Me.DialogResult = DialogResult.OK
         Me.Hide()
     End Sub
 
