@@ -396,6 +396,17 @@ Public Class fSample
         HelpHelper.LaunchHelp(HelpMode, NavMode, FormatNum, HelpInfo.GetHelpOnLineFormat(Me.ActiveControl), HelpInfo.GetHelpOffLineFormat(Me.ActiveControl), HelpInfo.GetHelpNameSpaceOnLine(Me.ActiveControl), Path.Combine(WorkingFolder, HelpInfo.GetHelpNameSpaceOffLine(Me.ActiveControl)))
     End Sub
 
+    ''' <summary>
+    ''' F1 raises HelpRequested, as Windows does through WM_HELP; Mono's X11 driver sends no WM_HELP.
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        If keyData = Keys.F1 Then
+            OnHelpRequested(New HelpEventArgs(MousePosition))
+            Return True
+        End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+
     Private Sub btn_QuerySave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_QuerySave.Click
         SaveQuery(False)
     End Sub
