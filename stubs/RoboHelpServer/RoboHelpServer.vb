@@ -8,7 +8,7 @@ Imports System.Text
 Imports System.Xml
 
 Public Class RoboHelpServer
-    Implements IDisposable
+    Inherits LoopbackServer
 
     Private Structure Topic
         Public Number As Integer
@@ -24,57 +24,42 @@ Public Class RoboHelpServer
         New Topic With {.Number = 4, .Title = "Running a query", .Url = "run_query.htm", .Summary = "Run the query against the database and view its SQL."},
         New Topic With {.Number = 5, .Title = "Global settings", .Url = "global_settings.htm", .Summary = "Comparison types, value functions and regular expressions."}}
 
-    Private ReadOnly _listener As New HttpListener
-
     ''' <summary>The host:port that CRoboEngine is given.</summary>
     Public ReadOnly Property Server As String
 
     Public Sub New(ByVal port As Integer)
+        MyBase.New(port)
         Server = "127.0.0.1:" & port
-        _listener.Prefixes.Add("http://" & Server & "/")
-        _listener.Start()
-        _listener.BeginGetContext(AddressOf Answer, Nothing)
     End Sub
 
-    Private Sub Answer(ByVal result As IAsyncResult)
-        Dim context As HttpListenerContext
-        Try
-            context = _listener.EndGetContext(result)
-            _listener.BeginGetContext(AddressOf Answer, Nothing)
-        Catch ex As Exception When TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is HttpListenerException
-            Return
-        End Try
-        Using response As HttpListenerResponse = context.Response
-            Dim body As String = String.Empty
-            If context.Request.HttpMethod = "GET" AndAlso context.Request.Url.AbsolutePath.ToLower = "/robo/bin/robo.dll" AndAlso context.Request.QueryString("cmd") = "ver" Then
-                body = "RoboHelp server stand-in 1.0"
-                response.ContentType = "text/plain"
-            ElseIf context.Request.HttpMethod = "POST" AndAlso context.Request.Url.AbsolutePath.ToLower = "/roboengine/roboengine.dll" Then
-                Dim request As New XmlDocument
-                request.Load(context.Request.InputStream)
-                Dim ns As New XmlNamespaceManager(request.NameTable)
-                ns.AddNamespace("e", "urn:RoboEngineService")
-                Dim call_ As XmlNode = request.SelectSingleNode("//e:Search | //e:RoboWindow", ns)
-                If call_ Is Nothing Then
-                    response.StatusCode = 400
-                Else
-                    Dim reply As String
-                    If call_.LocalName = "Search" Then
-                        reply = Search(call_.SelectSingleNode("bsSentence").InnerText)
-                    Else
-                        reply = RoboWindow(call_.SelectSingleNode("bsData").InnerText)
-                    End If
-                    body = SoapResponse(call_.LocalName, reply)
-                    response.ContentType = "text/xml; charset=utf-8"
-                End If
+    Protected Overrides Function Respond(ByVal request As HttpListenerRequest, ByVal response As HttpListenerResponse) As String
+        Dim body As String = String.Empty
+        If request.HttpMethod = "GET" AndAlso request.Url.AbsolutePath.ToLower = "/robo/bin/robo.dll" AndAlso request.QueryString("cmd") = "ver" Then
+            body = "RoboHelp server stand-in 1.0"
+            response.ContentType = "text/plain"
+        ElseIf request.HttpMethod = "POST" AndAlso request.Url.AbsolutePath.ToLower = "/roboengine/roboengine.dll" Then
+            Dim soap As New XmlDocument
+            soap.Load(request.InputStream)
+            Dim ns As New XmlNamespaceManager(soap.NameTable)
+            ns.AddNamespace("e", "urn:RoboEngineService")
+            Dim call_ As XmlNode = soap.SelectSingleNode("//e:Search | //e:RoboWindow", ns)
+            If call_ Is Nothing Then
+                response.StatusCode = 400
             Else
-                response.StatusCode = 404
+                Dim reply As String
+                If call_.LocalName = "Search" Then
+                    reply = Search(call_.SelectSingleNode("bsSentence").InnerText)
+                Else
+                    reply = RoboWindow(call_.SelectSingleNode("bsData").InnerText)
+                End If
+                body = SoapResponse(call_.LocalName, reply)
+                response.ContentType = "text/xml; charset=utf-8"
             End If
-            Dim bytes As Byte() = Encoding.UTF8.GetBytes(body)
-            response.ContentLength64 = bytes.Length
-            response.OutputStream.Write(bytes, 0, bytes.Length)
-        End Using
-    End Sub
+        Else
+            response.StatusCode = 404
+        End If
+        Return body
+    End Function
 
     Private Shared Function SoapResponse(ByVal method As String, ByVal value As String) As String
         Dim xml As New StringBuilder
@@ -145,8 +130,4 @@ Public Class RoboHelpServer
         End Using
         Return xml.ToString
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _listener.Close()
-    End Sub
 End Class
