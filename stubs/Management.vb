@@ -20,7 +20,7 @@ Namespace Global.System.Management
                 Case "Win32_PhysicalMedia"
                     Return New ManagementObjectCollection(PhysicalMedia())
                 Case Else
-                    Throw New ManagementException("Not found: " & _path)
+                    Throw New ArgumentException("Not found: " & _path)
             End Select
         End Function
 
@@ -113,14 +113,6 @@ Namespace Global.System.Management
 
         Public Sub New(ByVal value As Object)
             Me.Value = value
-        End Sub
-    End Class
-
-    Friend Class ManagementException
-        Inherits Exception
-
-        Public Sub New(ByVal message As String)
-            MyBase.New(message)
         End Sub
     End Class
 
