@@ -92,6 +92,21 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub SchemaComparisonTypesAreSavedAndLoaded()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim schema As cSchema = NewSampleSchema()
+        Dim custom As New cComparisonType(False, "sounds like", schema.ComparisonTypes) With {.SQLTemplate = "@f SOUNDS LIKE @1", .DisplayTemplate = "@1"}
+        custom.AppliesTo(fieldDataTypes.StringType) = True
+        schema.ComparisonTypes.Add(custom)
+        schema.SchemaToXMLFile("Sample.xds", dir)
+
+        Dim loaded As New cSchema("Sample.xds", dir)
+        Assert.Contains("Customers.`Full Name` SOUNDS LIKE 'Smith'", NewSampleQuery(loaded, "sounds like", "Smith").SQL())
+    End Sub
+
+    <Fact>
     Public Sub CriterionWithoutValueIsReportedInsteadOfSQL()
         cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
         Dim query As cQuery = NewSampleQuery(NewSampleSchema(), "equals")

@@ -354,10 +354,9 @@ Namespace Schema
 							Case "schema"
 								If xmlSchemaChildNode.HasChildNodes Then
 									' The whole document text, not just this node, is handed to
-									' the XSD reader. The scan stops here, so later sibling nodes
-									' are not visited.
+									' the XSD reader. The scan goes on to the schema's own
+									' comparison types that follow it.
 									Me.InitFromXSD(XMLDoc.OuterXml)
-									Exit For
 								End If
 
 							Case "sqldesignerschema"
