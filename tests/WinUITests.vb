@@ -86,6 +86,55 @@ Public Class WinUITests
         Assert.Matches("Orders.Region IN\s+\(\s*'North', 'West'\s*\)", sql)
     End Sub
 
+    <Fact>
+    Public Sub ListPopupHandsTheTickedValuesOnAndEscapeKeepsTheOldOnes()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim criteria As uQueryPanel = Nothing
+        Dim query As cQuery = BoundQuery(EngineTests.NewSampleSchema(), criteria)
+        Dim rf As cReturnField = query.ReturnFields.NewReturnField()
+        query.ReturnFields.Add(rf)
+        rf.FieldName = "Orders.Amount"
+        query.Schema.FindFieldByName("Customers.Full Name", False).ValueData.ValueDataType = ValueDataTypes.DataTableList
+        AddHandler query.QueryNeedsOptionsList,
+            Sub(q As cQuery, ByRef e As QueryNeedsOptionListEventArgs)
+                Dim names As New DataTable
+                names.Columns.Add("Name")
+                For Each name As String In {"Ann", "Bob", "Cy"}
+                    names.Rows.Add(name)
+                Next
+                e.OptionsList = names.DefaultView
+                e.ValueData.ValueDataValueID = "Name"
+                e.ValueData.ValueDataValueDisp = "Name"
+            End Sub
+        Using host As New Form
+            host.Controls.Add(criteria)
+            host.Show()
+            Dim cnd As cCondition = NewCondition(query, "Customers.Full Name", "in list")
+
+            For Each commit As Boolean In {False, True}
+                Dim editor As Editors.MultiSelectListEditor = CType(OpenEditor(criteria, cnd), Editors.MultiSelectListEditor)
+                Using popup As Form = editor.PopupControl
+                    editor.ShowDropDown()
+                    Dim list As CheckedListBox = popup.Controls.OfType(Of CheckedListBox).Single()
+                    list.SetItemChecked(0, True)
+                    list.SetItemChecked(2, True)
+                    If commit Then
+                        ' A click outside the popup closes it; the editor then ends the edit.
+                        Cursor.Position = host.PointToScreen(New Drawing.Point(1, 1))
+                        CType(popup, IMessageFilter).PreFilterMessage(Message.Create(host.Handle, &H201, IntPtr.Zero, IntPtr.Zero))
+                        Assert.False(editor.IsDropDownShown)
+                        Assert.True(editor.EndEdit())
+                    Else
+                        editor.HideDropDown()
+                        editor.CancelEdit()
+                        Assert.Null(cnd.ConditionValues)
+                    End If
+                End Using
+            Next
+        End Using
+        Assert.Matches("`Full Name` IN\s+\(\s*'Ann', 'Cy'\s*\)", query.SQL())
+    End Sub
+
     ''' <summary>Clicks the condition's first value link, as a user does, and returns the editor it opens.</summary>
     Private Shared Function OpenEditor(ByVal criteria As uQueryPanel, ByVal cnd As cCondition) As Control
         Dim row As uCriteriaRow = CType(cnd.UIObject, uCriteriaRow)

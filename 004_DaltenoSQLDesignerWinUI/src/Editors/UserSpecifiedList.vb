@@ -79,9 +79,10 @@ Namespace Editors
                     Try
                         ' Set while all checks are cleared and reapplied, so the ItemCheck handler
                         ' does not update the display for each item. The display is updated once
-                        ' at the end.
+                        ' at the end. The checked indices are copied, since unchecking changes
+                        ' them and Mono's collection is enumerated live.
                         _skipItemCheckProcessing = True
-                        For Each i As Integer In lst_Values.CheckedIndices
+                        For Each i As Integer In New ArrayList(lst_Values.CheckedIndices)
                             lst_Values.SetItemCheckState(i, Windows.Forms.CheckState.Unchecked)
                         Next
                         If _value IsNot Nothing Then
@@ -372,6 +373,15 @@ Namespace Editors
             End If
             Return True
         End Function
+
+        Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+            MyBase.OnVisibleChanged(e)
+            ' Mono's grid starts a new row only when the current cell moves onto it, not on an empty
+            ' table it was bound to, so the first value typed would be dropped.
+            If Visible AndAlso dtbl.Rows.Count = 0 AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then
+                DataGrid1.CurrentCell = New DataGridCell(0, 0)
+            End If
+        End Sub
 
         Private Sub DataGrid1_GotFocus(sender As Object, e As System.EventArgs) Handles DataGrid1.GotFocus
             PopupEditor.FocusParentForm()

@@ -443,6 +443,9 @@ Namespace Editors.PopupControl
     Private Sub FocusForm(ByVal FormHandle As IntPtr)
         ' 134 is the same number that PopupFormBase.DefWndProc checks as &H86. That check acts
         ' only when wParam is 0, so this call, with wParam 1, does not close the popup.
+        ' Mono has no user32.dll, and there the window manager draws the owner's frame, so the
+        ' cue is not needed.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Exit Sub
         SendMessage(FormHandle, 134, UInt32.Parse("1"), UInt32.Parse("0"))
     End Sub
 
@@ -504,6 +507,9 @@ Namespace Editors.PopupControl
 
         Public Sub New()
             InitializeComponent()
+            ' Like a combo's button, a click leaves the focus in the text box. Mono would
+            ' otherwise move it here, ending the edit while the click is still handled.
+            SetStyle(ControlStyles.Selectable, False)
         End Sub
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)

@@ -7,6 +7,7 @@ Namespace Editors.PopupControl
 ''' who may then get access to DisplayMember, ValueMember, Value, Setvalue, getDisplayValue, and DataSOurce
 ''' </summary>
 Partial Public Class PopupFormBase
+    Implements System.Windows.Forms.IMessageFilter
 
     ''' <summary>
     ''' Set by PopupEditor.PopupControl when this popup is attached, and cleared to Nothing when it
@@ -50,6 +51,35 @@ Partial Public Class PopupFormBase
 jumpover:
         MyBase.DefWndProc(m)
     End Sub
+
+    ''' <summary>
+    ''' Mono's X11 driver sends no &amp;H86 when the popup loses activation (without a window manager,
+    ''' no activation at all). There a click outside the popup and its editor closes it the same
+    ''' way, before the click reaches its target.
+    ''' </summary>
+    Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            If Visible Then
+                Application.AddMessageFilter(Me)
+            Else
+                Application.RemoveMessageFilter(Me)
+                ' As the owner's activation does on Windows, focus goes back to the editor's text
+                ' box, so that Enter or a click elsewhere ends the edit.
+                If Me._popupEditor IsNot Nothing Then Me._popupEditor.textEditor.Focus()
+            End If
+        End If
+        MyBase.OnVisibleChanged(e)
+    End Sub
+
+    Private Function PreFilterMessage(ByRef m As System.Windows.Forms.Message) As Boolean Implements System.Windows.Forms.IMessageFilter.PreFilterMessage
+        ' &H201 and &H204 are WM_LBUTTONDOWN and WM_RBUTTONDOWN.
+        If (m.Msg = &H201 OrElse m.Msg = &H204) AndAlso Me._popupEditor IsNot Nothing AndAlso Me._preventClose = False _
+           AndAlso Not Bounds.Contains(MousePosition) AndAlso Not Me._popupEditor.RectangleToScreen(Me._popupEditor.ClientRectangle).Contains(MousePosition) Then
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
+            _popupEditor.HideDropDown()
+        End If
+        Return False
+    End Function
 
     ''' <summary>
     ''' Base defaults are an empty display, a Nothing value, and an ignored data source; derived
