@@ -83,8 +83,12 @@ Public Class SampleTests
         Find(Of Button)("btn_LoadQuery").PerformClick()
     End Sub
 
+    Private Shared Function SubMenu(ByVal f As Form, ByVal text As String) As MenuItem
+        Return f.Menu.MenuItems.Cast(Of MenuItem).SelectMany(Function(m) m.MenuItems.Cast(Of MenuItem)).Single(Function(m) m.Text.Contains(text))
+    End Function
+
     Private Function NewQueryMenu() As MenuItem
-        Return _main.Menu.MenuItems.Cast(Of MenuItem).SelectMany(Function(m) m.MenuItems.Cast(Of MenuItem)).Single(Function(m) m.Text.Contains("New Query"))
+        Return SubMenu(_main, "New Query")
     End Function
 
     <Fact>
@@ -150,6 +154,17 @@ Public Class SampleTests
 
         Assert.Same(loaded, LoadedQuery)
         Assert.Equal(queries, Directory.GetFiles(_main.DataDir, "*.xdq").Length)
+    End Sub
+
+    <Fact>
+    Public Sub SchemaDesignerClosedFromItsMenuOpensAgain()
+        For Each time As Integer In {1, 2}
+            SubMenu(_main, "Edit Schema").MenuItems(0).PerformClick()
+            Dim designer As fSchema = Application.OpenForms.OfType(Of fSchema).Single()
+            Assert.True(designer.Visible)
+            SubMenu(designer, "Close Designer").PerformClick()
+        Next
+        Assert.Empty(Application.OpenForms.OfType(Of fSchema))
     End Sub
 
     ' The database jobs run against the sample database on this machine (stubs/sampledb) through

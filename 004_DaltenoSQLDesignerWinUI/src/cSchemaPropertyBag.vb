@@ -341,6 +341,9 @@ Public Class cSchemaPropertyBag
           ' Nothing clears the grid under a generic heading.
           _PropertyWindow.SetSelectedObject("Properties", Nothing)
         End If
+        ' The same bag serves every table (or field, or relation); Mono's grid does not re-read an
+        ' object it already shows.
+        RefreshPropertyWindow()
       End If
     End Set
   End Property

@@ -113,6 +113,7 @@ Public Class fSchema
           openFile.RestoreDirectory = True
           If openFile.ShowDialog = DialogResult.OK Then
             Me.SchemaGUI.Schema.SchemaToXMLFile(openFile.FileName, String.Empty)
+            Me.SchemaGUI.Schema.SchemaFileName = openFile.FileName
           Else
             ' The GUID was replaced before the dialog opened, so cancelling puts the original back
             ' and leaves the in-memory schema unchanged.
@@ -153,7 +154,7 @@ Public Class fSchema
 
   Private Sub mi_File_Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mi_File_Close.Click
     ' Close Schema:
-    Me.Hide()
+    Me.Close()
   End Sub
 
   Private Sub mi_Schema_NewDBObjectsDirect_Click(sender As Object, e As EventArgs) Handles mi_Schema_NewDBObjectsDirect.Click
@@ -342,8 +343,8 @@ Public Class fSchema
   End Sub
 
   Private Sub fSchema_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-    ' Only a modal session shuts the panel's UI down here. Close Designer just hides the form, and
-    ' Dispose also calls CloseUI.
+    ' Only a modal session shuts the panel's UI down here. A modeless form is disposed once
+    ' closed, and Dispose also calls CloseUI.
     If Me.Modal Then
       Me.SchemaPanel.CloseUI()
     End If

@@ -92,8 +92,10 @@ Public Class uSchemaPanel
             Try
                 Me._Refreshing = True
                 ' The surface is refreshed first and the join lines drawn second, so the lines end
-                ' up on top of the freshly painted panel.
-                Me.pnl_Surface.Refresh()
+                ' up on top of the freshly painted panel. Mono paints the transparent tables
+                ' later, each raising this Paint again, so a Refresh there never stops; the
+                ' lines are drawn with the surface as it is.
+                If Type.GetType("Mono.Runtime") Is Nothing Then Me.pnl_Surface.Refresh()
                 Me.DrawRelations()
             Finally
                 Me._Refreshing = False

@@ -630,10 +630,11 @@ Public Class uTable
     ''' table.
     ''' </summary>
     Private Sub RaiseMouseOverCaptionEvent(ByVal leaving As Boolean)
+        ' Mono raises MouseLeave also when the closing designer has taken the table off its panel.
         If leaving Then
-            SchemaPanel.RaiseSchemaElementMouseHoverEvent(Control.MousePosition)
+            SchemaPanel?.RaiseSchemaElementMouseHoverEvent(Control.MousePosition)
         Else
-            SchemaPanel.RaiseSchemaElementMouseHoverEvent(_table, Control.MousePosition)
+            SchemaPanel?.RaiseSchemaElementMouseHoverEvent(_table, Control.MousePosition)
         End If
     End Sub
 

@@ -689,6 +689,8 @@ Public Class fSample
         ' changes made there show in the menus. Both must exist for this GUID; LoadSchemaList and
         ' mnu_SchemaNew_Click create them in pairs.
         SchGUID = Schema.SchemaGUID
+        ' Save As with a new GUID makes a schema the menus do not hold yet.
+        If SchemaMenu(SchGUID) Is Nothing Then AddSchemaMenus()
         SchemaMenu(SchGUID).SchemaFileName = Schema.SchemaFileName
         SchemaMenu(SchGUID).Text = Schema.SchemaName
         SchemaMenu(SchGUID).SchemaGUID = SchGUID
@@ -713,7 +715,6 @@ Public Class fSample
     Private Sub mnu_SchemaNew_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnu_SchemaNew.Click
         Dim SchemaName As String
         Dim f As fPrompt
-        Dim ThisSchemaItem As Integer
 
         ' first assure that this isn't a duplicate schema menu.
         If Not SaveSchemaCheck("NewSchema") Then Exit Sub
@@ -735,27 +736,36 @@ Public Class fSample
 
             Schema.SchemaFileName = Path.Combine(DataDir, SchemaName + ".xds")
             Schema.SchemaName = SchemaName
-            ' Create a menu item for this schema
-            If Not _SchemaItems Is Nothing Then
-                ' Grows the array by one and keeps the existing items; the Nothing branch applies
-                ' only if LoadSchemaList never ran.
-                ThisSchemaItem = _SchemaItems.GetUpperBound(0) + 1
-                ReDim Preserve _SchemaItems(ThisSchemaItem)
-            Else
-                ThisSchemaItem = 0
-                ReDim _SchemaItems(ThisSchemaItem)
-            End If
-
-            _SchemaItems(ThisSchemaItem) = New SchemaMenuItem(Schema.SchemaName, Schema.SchemaFileName, Schema.SchemaGUID, SchemaMenuItem.SchemaMenuItemContexts.EditSchemaContext)
-            mnu_SchemaEdit.MenuItems.Add(_SchemaItems(ThisSchemaItem))
-
-            ' Add a new menu Item for the new Schema
-            mnu_QueryNew.MenuItems.Add(New SchemaMenuItem(Schema.SchemaName, Schema.SchemaFileName, Schema.SchemaGUID, SchemaMenuItem.SchemaMenuItemContexts.NewQueryContext))
+            AddSchemaMenus()
             EditSchema(Schema.SchemaGUID)
 
         End If
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Adds the schema's entries to the Edit Schema and New Query menus.
+    ''' </summary>
+    Private Sub AddSchemaMenus()
+        Dim ThisSchemaItem As Integer
+
+        ' Create a menu item for this schema
+        If Not _SchemaItems Is Nothing Then
+            ' Grows the array by one and keeps the existing items; the Nothing branch applies
+            ' only if LoadSchemaList never ran.
+            ThisSchemaItem = _SchemaItems.GetUpperBound(0) + 1
+            ReDim Preserve _SchemaItems(ThisSchemaItem)
+        Else
+            ThisSchemaItem = 0
+            ReDim _SchemaItems(ThisSchemaItem)
+        End If
+
+        _SchemaItems(ThisSchemaItem) = New SchemaMenuItem(Schema.SchemaName, Schema.SchemaFileName, Schema.SchemaGUID, SchemaMenuItem.SchemaMenuItemContexts.EditSchemaContext)
+        mnu_SchemaEdit.MenuItems.Add(_SchemaItems(ThisSchemaItem))
+
+        ' Add a new menu Item for the new Schema
+        mnu_QueryNew.MenuItems.Add(New SchemaMenuItem(Schema.SchemaName, Schema.SchemaFileName, Schema.SchemaGUID, SchemaMenuItem.SchemaMenuItemContexts.NewQueryContext))
     End Sub
 #End Region
 
