@@ -67,7 +67,7 @@ Public Class EngineTests
     Public Sub TemplatesFillEveryTokenAndList()
         cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
         Dim schema As cSchema = NewSampleSchema()
-        Assert.Matches("`Full Name` BETWEEN 'a'\s+AND 'm'", NewSampleQuery(schema, "between", "a", "m").SQL())
+        Assert.Matches("`Full Name` BETWEEN 'a'\s+AND 'm'", NewSampleQuery(schema, "is between", "a", "m").SQL())
         Assert.Matches("`Full Name` LIKE '%mit%'", NewSampleQuery(schema, "contains", "mit").SQL())
         Assert.Matches("`Full Name` IN\s+\(\s*'a', 'b'\s*\)", NewSampleQuery(schema, "in list", "a", "b").SQL())
         Assert.Matches("`Full Name` IS NULL", NewSampleQuery(schema, "Is null").SQL())

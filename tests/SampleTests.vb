@@ -158,13 +158,37 @@ Public Class SampleTests
 
     <Fact>
     Public Sub SchemaDesignerClosedFromItsMenuOpensAgain()
+        Dim schema As cSchema = Nothing
         For Each time As Integer In {1, 2}
             SubMenu(_main, "Edit Schema").MenuItems(0).PerformClick()
             Dim designer As fSchema = Application.OpenForms.OfType(Of fSchema).Single()
             Assert.True(designer.Visible)
+            schema = designer.Schema
             SubMenu(designer, "Close Designer").PerformClick()
         Next
         Assert.Empty(Application.OpenForms.OfType(Of fSchema))
+        ' The designer's table layout marks the schema edited; other tests would be asked to save it.
+        schema.NeedsSaving = False
+    End Sub
+
+    <Fact>
+    Public Sub TheDecadeFunctionFillsIsBetweenAndIsNotBetween()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim query As New cQuery(New cSchema("Sample.xds", _main.DataDir))
+        AddHandler query.QueryNeedsFunctionList, AddressOf _main.QueryNeedsFunctionList
+        AddHandler query.QueryNeedsFunctionResult, AddressOf _main.QueryNeedsFunctionResult
+        Dim rf As cReturnField = query.ReturnFields.NewReturnField()
+        query.ReturnFields.Add(rf)
+        rf.FieldName = "Orders.OrderID"
+        Dim cnd As cCondition = query.WhereConditions.NewCondition()
+        cnd.ComparisonField = query.Schema.FindFieldByName("Orders.OrderDate", False)
+        cnd.ValueSourceType = ValueSourceTypes.FunctionResult
+        cnd.ValueSourceTitle = "decade of 1990"
+
+        cnd.ComparisonTypeName = "is between"
+        Assert.Matches("Orders.OrderDate BETWEEN '1990-01-01'\s+AND '1999-12-31'", query.SQL())
+        cnd.ComparisonTypeName = "is not between"
+        Assert.Matches("Orders.OrderDate NOT BETWEEN '1990-01-01'\s+AND '1999-12-31'", query.SQL())
     End Sub
 
     ' The database jobs run against the sample database on this machine (stubs/sampledb) through

@@ -135,6 +135,36 @@ Public Class WinUITests
         Assert.Matches("`Full Name` IN\s+\(\s*'Ann', 'Cy'\s*\)", query.SQL())
     End Sub
 
+    <Fact>
+    Public Sub IntegerFieldsOfferAggregatesAndDateCriteriaTheEditorWithTime()
+        cSchema.DatabaseEngineType = DatabaseEngineTypes.MySQLDatabase
+        Dim ds As New DataSet("Sample")
+        Dim orders As DataTable = ds.Tables.Add("Orders")
+        orders.Columns.Add("OrderID", GetType(Integer))
+        orders.Columns.Add("Placed", GetType(Date))
+        cSchema.GlobalSettingsFilePath = EngineTests.GlobalSettingsFile
+        Dim criteria As uQueryPanel = Nothing
+        Dim query As cQuery = BoundQuery(New cSchema(ds, Nothing), criteria)
+        ' The panels build these menus as the user opens a row's menu or a value link.
+        Dim sumOffered As New List(Of Boolean)
+        For Each name As String In {"Orders.Placed", "Orders.OrderID"}
+            Dim rf As cReturnField = query.ReturnFields.NewReturnField()
+            query.ReturnFields.Add(rf)
+            rf.FieldName = name
+            Dim aggregates As MenuItem = CType(CallFriend(query.ReturnSetGUI, "GetAggregateFunctionMenu", rf), MenuItem)
+            sumOffered.Add(aggregates.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = "Sum").Enabled)
+        Next
+        Assert.Equal({False, True}, sumOffered)
+
+        CallFriend(criteria, "BuildValueMenu", NewCondition(query, "Orders.Placed", "equals"))
+        Dim values As Menu = CType(criteria.GetType().GetProperty("cm_Values", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(criteria), Menu)
+        Assert.Contains("Enter Value (with Time)", values.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
+    End Sub
+
+    Private Shared Function CallFriend(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Return target.GetType().GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, args)
+    End Function
+
     ''' <summary>Clicks the condition's first value link, as a user does, and returns the editor it opens.</summary>
     Private Shared Function OpenEditor(ByVal criteria As uQueryPanel, ByVal cnd As cCondition) As Control
         Dim row As uCriteriaRow = CType(cnd.UIObject, uCriteriaRow)

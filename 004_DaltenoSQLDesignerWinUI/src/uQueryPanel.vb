@@ -767,7 +767,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
                 ' The time variant is offered only for DateTime fields with the normal editor.
                 ' Its third argument sets AlternateEditor, which ValueClicked passes on to
                 ' ActivateEditor.
-                If ForThisCondition.ComparisonField.ValueEditorData.ValueEditorType = Common.ValueEditorTypes.PlainText AndAlso
+                If ForThisCondition.ComparisonField.ValueEditorData.ValueEditorType = Common.ValueEditorTypes.AutoSelect AndAlso
                    ForThisCondition.ComparisonField.FieldDataType = Common.fieldDataTypes.DateType Then _
                     cm_Values.MenuItems.Add(New CommonUI.ValueMenuItem("Enter Value (with Time)", Common.ValueSourceTypes.QueryEditor, True))
             End If
@@ -959,7 +959,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
                     Case Common.fieldDataTypes.DateType
                         _aggregateFunctionMenu.DisableAggregateFunctions(Common.AggregateFunctions.fnAvg Or _
                                                                          Common.AggregateFunctions.fnSum, hasAggregation)
-                    Case Common.fieldDataTypes.DecimalType
+                    Case Common.fieldDataTypes.IntegerType
                         _aggregateFunctionMenu.DisableAggregateFunctions(False, hasAggregation)
                     Case Common.fieldDataTypes.DecimalType
                         _aggregateFunctionMenu.DisableAggregateFunctions(False, hasAggregation)

@@ -236,8 +236,8 @@ Partial Public Class fDBSelector
     End Sub
 
     Private Sub btn_OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_OK.Click
+        ' Setting DialogResult closes the dialog, unless Closing keeps it open for the user.
         DialogResult = DialogResult.OK
-        Me.Hide()
     End Sub
 
     Private Sub btn_Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Cancel.Click

@@ -16,6 +16,7 @@ Imports System.Data.DataView
 Imports System.Data.OleDb
 
 Public Class fSample
+    Implements IMessageFilter
     Private _SchemaItems() As SchemaMenuItem
     Private _Schema As cSchema
     Private _Query As cQuery
@@ -40,6 +41,12 @@ Public Class fSample
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            ' Mono's LinkLabel misplaces the pieces of a centred text and draws none of them.
+            llbl_QuerySchema.TextAlign = ContentAlignment.MiddleLeft
+            ' Mono's X11 driver sends no WM_HELP; PreFilterMessage turns F1 into help requests.
+            Application.AddMessageFilter(Me)
+        End If
         AddHandler SchemaMenuItem.SchemaSelectedEvent, AddressOf SchemaMenuItem_Click
 
     End Sub
@@ -301,8 +308,9 @@ Public Class fSample
         f.DBMSMode = DBMSMode
         f.cas = cas
         _HelpOverride = 7
-        If f.ShowDialog(Me) = DialogResult.OK Then
-            _HelpOverride = 0
+        f.ShowDialog(Me)
+        _HelpOverride = 0
+        If f.DialogResult = DialogResult.OK Then
             If LoadDBInfo() Then
                 LoadSchemaList()
                 LoadQueryList()
@@ -397,14 +405,26 @@ Public Class fSample
     End Sub
 
     ''' <summary>
-    ''' F1 raises HelpRequested, as Windows does through WM_HELP; Mono's X11 driver sends no WM_HELP.
+    ''' F1 in this window or a dialog it owns raises HelpRequested here, and F1 in the schema
+    ''' designer the designer's, as Windows does through WM_HELP, which passes from a window to its
+    ''' owner.
     ''' </summary>
-    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-        If keyData = Keys.F1 Then
+    Private Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+        ' &H100 is WM_KEYDOWN.
+        If m.Msg <> &H100 OrElse m.WParam.ToInt32 <> Keys.F1 Then Return False
+        ' Once a dialog has closed, Mono with no window manager leaves no window with the focus; the
+        ' key is then this window's, as Windows gives the focus back to the owner.
+        Dim f As Form = If(Control.FromChildHandle(m.HWnd), Me).FindForm()
+        While f IsNot Nothing AndAlso f IsNot Me AndAlso f IsNot _SchemaDesigner
+            ' On Windows a dialog shown with no owner is owned by the active window.
+            f = If(f.Owner, If(f.Modal, Me, Nothing))
+        End While
+        If f Is Me Then
             OnHelpRequested(New HelpEventArgs(MousePosition))
-            Return True
+        ElseIf f IsNot Nothing Then
+            SchemaDesignerHelpRequested(f, New HelpEventArgs(MousePosition))
         End If
-        Return MyBase.ProcessCmdKey(msg, keyData)
+        Return f IsNot Nothing
     End Function
 
     Private Sub btn_QuerySave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_QuerySave.Click
@@ -582,10 +602,14 @@ Public Class fSample
                     SchemaLabelLA = New LinkArea(llbl_QuerySchema.Text.Length - SchemaNameInfo.Length + 2, SchemaNameInfo.Length - 3)
                     llbl_QuerySchema.LinkArea = SchemaLabelLA
                 End If
+                llbl_QuerySchema.Enabled = True
             Else
                 llbl_QuerySchema.Text = String.Empty
                 SchemaLabelLA = New LinkArea(0, 0)
                 llbl_QuerySchema.LinkArea = SchemaLabelLA
+                ' Mono's LinkLabel keeps no link list for an empty text and fails on the next mouse
+                ' move over it; a disabled label gets none.
+                llbl_QuerySchema.Enabled = False
             End If
         End Set
     End Property
