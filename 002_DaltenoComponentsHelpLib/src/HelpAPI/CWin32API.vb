@@ -15,7 +15,7 @@ Public Class CWin32API
     ''' </summary>
     Public Declare Function HtmlHelp Lib "hhctrl.ocx" Alias "HtmlHelp" (ByVal hWndMain As Integer, ByVal lpszHelp As String, ByVal uCommand As Integer, ByRef dwData As HH_FTS_QUERY) As Integer
 
-    Public Declare Function InternetGetConnectedState Lib "wininet.dll" Alias "InternetGetConnectedState" (ByRef nFlags As Long, ByVal nReserved As Long) As Boolean
+    Public Declare Function InternetGetConnectedState Lib "wininet.dll" Alias "InternetGetConnectedState" (ByRef nFlags As Integer, ByVal nReserved As Integer) As Boolean
     Public Declare Function InternetOpen Lib "wininet.dll" Alias "InternetOpen" (ByVal strAgent As String, ByVal dwAccessType As Integer, ByVal strProxyName As String, ByVal strProxyBypass As String, ByVal dwFlag As Integer) As Integer
     Public Declare Function InternetOpenUrl Lib "wininet.dll" Alias "InternetOpenUrl" (ByVal hInternet As Integer, ByVal strURL As String, ByVal strHeader As String, ByVal dwHeaderLength As Integer, ByVal dwFlags As Integer, ByVal dwContext As Integer) As Integer
     Public Declare Function HttpQueryInfo Lib "wininet.dll" Alias "HttpQueryInfo" (ByVal hRequest As Integer, ByVal dwInfoLevel As Integer, ByRef lData As Integer, ByRef lLength As Integer, ByRef lIndex As Integer) As Boolean
