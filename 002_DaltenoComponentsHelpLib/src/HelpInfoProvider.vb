@@ -138,8 +138,8 @@ Public Class HelpInfoProvider
 #Region " Class Member Variables. "
     Private _OffLineDefault As String
     Private _OnLineDefault As String
-    Private _OffLineFormatDefault As HelpInfoFormats
-    Private _OnLineFormatDefault As HelpInfoFormats
+    Private _OffLineFormatDefault As HelpInfoFormats = HelpInfoFormats.WebPageHelp
+    Private _OnLineFormatDefault As HelpInfoFormats = HelpInfoFormats.WebPageHelp
 #End Region
 
 #Region " Class Constructor and Destructor"
@@ -155,7 +155,7 @@ Public Class HelpInfoProvider
         MyClass.New()
         If Not IsNothing(container) Then container.Add(CType(Me, System.ComponentModel.IComponent))
     End Sub
-    Protected Overloads Sub Dispose(ByVal disposing As Boolean)
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         ' The Hashtables below are cleared whatever the value of disposing, so they stop holding
         ' the controls they use as keys.
         If disposing Then
@@ -185,6 +185,15 @@ Public Class HelpInfoProvider
             htHelpTopicNum.Clear()
             htHelpTopicNum = Nothing
         End If
+        If Not htHelpOnLineFormat Is Nothing Then
+            htHelpOnLineFormat.Clear()
+            htHelpOnLineFormat = Nothing
+        End If
+        If Not htHelpOffLineFormat Is Nothing Then
+            htHelpOffLineFormat.Clear()
+            htHelpOffLineFormat = Nothing
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 #End Region
 
@@ -229,6 +238,10 @@ Public Class HelpInfoProvider
                         Return _OnLineDefault
                     ElseIf PropTable Is Me.htHelpNameSpaceOffLine Then
                         Return _OffLineDefault
+                    ElseIf PropTable Is Me.htHelpOnLineFormat Then
+                        Return CInt(_OnLineFormatDefault).ToString
+                    ElseIf PropTable Is Me.htHelpOffLineFormat Then
+                        Return CInt(_OffLineFormatDefault).ToString
                     Else
                         ' Out of luck, abort.
                         Return Nothing
@@ -248,6 +261,10 @@ Public Class HelpInfoProvider
                     Return _OnLineDefault
                 Case HelpProperty.htHelpNameSpaceOffLine
                     Return _OffLineDefault
+                Case HelpProperty.htHelpFormatOnLine
+                    Return CInt(_OnLineFormatDefault).ToString
+                Case HelpProperty.htHelpFormatOffLine
+                    Return CInt(_OffLineFormatDefault).ToString
                 Case HelpProperty.htHelpMode
                     Return 0.ToString ' Help Inherit Value.
                 Case HelpProperty.htHelpNavigator
