@@ -238,6 +238,8 @@ Public Class Common
                     End Select
                 Catch fx As FormatException
                     vr.Passed = False
+                Catch ox As OverflowException
+                    vr.Passed = False
                 End Try
 
                 If vr.Passed AndAlso cond.ComparisonField.ValueEditorData.HasValidation Then
@@ -245,16 +247,17 @@ Public Class Common
                         With cond.ComparisonField.ValueEditorData
                             'validation greater than
                             If .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "GTValue").PropValue.Length > 0 Then
-                                If value < .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "GTValue").PropValue Then
-                                    ' The bounds are compared as text under the project's Option
-                                    ' Compare setting, not as numbers or dates.
+                                If CompareBound(value, .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "GTValue").PropValue, cond.ComparisonField.FieldDataType) < 0 Then
+                                    ' Whole-number and decimal bounds are compared as numbers. Other
+                                    ' bounds are compared as text under the project's Option
+                                    ' Compare setting.
                                     vr.ErrorMessage = String.Format("Field value must be greater than or equal to '{0}'.", .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "GTValue").PropValue)
                                     vr.Passed = False
                                 End If
                             End If
                             'validation less than
                             If .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "LTValue").PropValue.Length > 0 Then
-                                If value > .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "LTValue").PropValue Then
+                                If CompareBound(value, .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "LTValue").PropValue, cond.ComparisonField.FieldDataType) > 0 Then
                                     vr.ErrorMessage = String.Format("Field value must be less than or equal to '{0}'.", .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "LTValue").PropValue)
                                     vr.Passed = False
                                 End If
@@ -274,10 +277,10 @@ Public Class Common
                                 End If
                             End If
                             'regex
-                            If .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "Regex").PropValue.Length > 0 Then
+                            If vr.Passed AndAlso .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "Regex").PropValue.Length > 0 Then
                                 vr.ErrorMessage = "This field requires a valid format. The value provided is not in the correct format."
-                                ' Whatever the earlier checks in this block decided, Passed is set
-                                ' again from the regex result alone. Setting Passed to True also
+                                ' The regex runs only when the earlier checks in this block passed,
+                                ' and Passed is then set from its result. Setting Passed to True also
                                 ' clears ErrorMessage.
                                 vr.Passed = System.Text.RegularExpressions.Regex.IsMatch(value, .PropElement(Schema.cValueEditorData.PropElementType.ValidationProp, "Regex").PropValue)
                             End If
@@ -300,6 +303,15 @@ Public Class Common
             ' A value provider takes over the value, so no type or rule checks run here.
             Return New ValidationResult With {.Passed = True}
         End If
+    End Function
+
+    Private Shared Function CompareBound(ByVal value As String, ByVal bound As String, ByVal dataType As fieldDataTypes) As Integer
+        If dataType = fieldDataTypes.IntegerType OrElse dataType = fieldDataTypes.DecimalType Then
+            Return [Decimal].Parse(value).CompareTo([Decimal].Parse(bound))
+        End If
+        If value < bound Then Return -1
+        If value > bound Then Return 1
+        Return 0
     End Function
 
 
@@ -793,6 +805,8 @@ Public Class Common
                 Next
                 c(index) = New ConditionValue(value, tokenPattern)
                 _values = c.ToArray
+            ElseIf _values(index) Is Nothing Then
+                _values(index) = New ConditionValue(value, tokenPattern)
             Else
                 ' The existing ConditionValue is changed in place, so anyone holding a reference
                 ' to it sees the new value and token.
