@@ -101,7 +101,7 @@ Namespace Query
                             Me.Parent.Query.ReevaluateGrouping()
                         End If
                     End If
-                    If HasGUI Then _UIObject.FieldName = Value.DisplayName
+                    If HasGUI Then _UIObject.FieldName = Me.DisplayName
                 End If
             End Set
         End Property
@@ -171,7 +171,7 @@ Namespace Query
                         Dim rf As cReturnField
                         For Each rf In _parent
                             If Not rf Is Me Then
-                                If LCase(Trim(rf.AliasName)) = Value Then
+                                If LCase(Trim(rf.AliasName)) = LCase(Trim(Value)) Then
                                     Throw New ArgumentException(String.Format("The Return Field's Alias name cannot be changed to {0} as that name is already used for a return field in this table.", Value))
                                 End If
                             End If
@@ -293,6 +293,7 @@ Namespace Query
                 .WriteElementString("ReturnSetOrder", ReturnSetOrder.ToString)
                 .WriteElementString("ReturnSetSortOrder", ReturnSetSortOrder.ToString)
                 .WriteElementString("ReturnSortDirection", CInt(Me.ReturnSortDirection).ToString)
+                If Len(_aliasName) > 0 Then .WriteElementString("AliasName", _aliasName)
                 .WriteEndElement()
             End With
 
@@ -437,7 +438,7 @@ Namespace Query
                     Dim OK1, OK2 As Boolean
                     Dim x As Integer
                     For x = 0 To Field.Table.FieldCount - 1
-                        If Not Field.Table.Fields.Item(x) Is Me Then
+                        If Not Field.Table.Fields.Item(x) Is Field Then
                             'Look for where the field does not start the expression or end it. Then look for the characters before and after.
                             start = expression.IndexOf(Field.Table.Fields.Item(x).FieldName.ToLower)
                             Select Case start
@@ -446,6 +447,7 @@ Namespace Query
                                 Case 0
                                     'Beginning of expression
                                     OK1 = True
+                                    OK2 = True
                                     If expression.Length > Field.Table.Fields.Item(x).FieldName.Length Then
                                         OK2 = Not Char.IsLetterOrDigit(expression.Chars(Field.Table.Fields.Item(x).FieldName.Length))
                                     End If
@@ -577,7 +579,7 @@ Namespace Query
             ' is appended only if it is not already present.
             If Index <= List.Count Then
                 If List.Contains(ReturnField) Then List.Remove(ReturnField)
-                List.Insert(Index, ReturnField)
+                List.Insert(Math.Min(Index, List.Count), ReturnField)
                 _query.NeedsSaving = True
             Else
                 If Not List.Contains(ReturnField) Then
@@ -668,7 +670,7 @@ Namespace Query
             For Each rf In Me
                 ' Returns the first match by plain field name, compared case-sensitively, or
                 ' Nothing.
-                If rf.Field.FieldName = FieldName Then Return rf
+                If Not rf.Field Is Nothing AndAlso rf.Field.FieldName = FieldName Then Return rf
             Next
             Return Nothing
         End Function
