@@ -55,6 +55,7 @@ Public Class cComparisonType
     Public Sub New(ByVal ComparisonCollection As cComparisonTypes)
         'blank with parent
         Me._appliesTo = New Boolean(UBound(System.Enum.GetNames(GetType(Common.fieldDataTypes)))) {}
+        Me._parentCollection = ComparisonCollection
         Me._isInitialized = True
     End Sub
     Public Sub New(ByVal IsGlobal As Boolean, ByVal ComparisonTypeName As String, ByVal ComparisonCollection As cComparisonTypes)
@@ -88,9 +89,9 @@ Public Class cComparisonType
                     Me._SQLTemplate = CCN.InnerText
                 Case "displaytemplate"
                     Me._displayTemplate = CCN.InnerText
-                ' The global flag is read from a SQLDesignerScript element; "1"/"0" or
+                ' The global flag is read from an IsGlobal or SQLDesignerScript element; "1"/"0" or
                 ' "True"/"False" convert to Boolean.
-                Case "sqldesignerscript"
+                Case "sqldesignerscript", "isglobal"
                     Me._comparisonGlobal = CCN.InnerText
                 Case "appliestoarray"
                     ' The array length follows the number of saved values, not the current enum
