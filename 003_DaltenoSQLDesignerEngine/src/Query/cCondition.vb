@@ -68,7 +68,7 @@ Namespace Query
                             '''' If we are counting records OR an aggregate was specified, then the field may
                             '''' no longer be available in the Schema. This case is handled at the point of
                             '''' construction of the actual SQL so don't throw away the XML or anything.
-                            Exit For
+                            Exit Select
                         End If
 
                     Case "comparisontypename"
@@ -865,8 +865,8 @@ Namespace Query
 
                 'If the field is NonPersistent we need to add the category to the field element
                 If Me.ComparisonField IsNot Nothing AndAlso Me.ComparisonField.Table.NonPersistentTable AndAlso Me.ComparisonField.Table.NonPersistentTableCategory.Length() > 0 Then
-                    ' When the loader cannot find this field it stops reading, so every element
-                    ' written after this one is skipped for that row.
+                    ' When the loader cannot find this field it still reads every element
+                    ' written after this one for that row.
                     .WriteElementString("ComparisonFieldName", Me.ComparisonField.Table.NonPersistentTableCategory & "|" & Me.ComparisonFieldName)
                 Else
                     .WriteElementString("ComparisonFieldName", Me.ComparisonFieldName)
