@@ -218,7 +218,7 @@ Namespace Schema
                         ' other field's alias and field name.
                         For Each OfColl In _table.Fields
                             If Not OfColl Is Me Then
-                                If LCase(Trim(OfColl.AliasName)) = StrippedCol OrElse LCase(Trim(OfColl.FieldName)) = StrippedCol Then Throw New InvalidOperationException("The Field's Alias name cannot be changed to " & Value & " as that name is already used for a field elsewhere in this table.")
+                                If LCase(Trim(OfColl.AliasNameWithoutDelimiters)) = StrippedCol OrElse LCase(Trim(OfColl.FieldName)) = StrippedCol Then Throw New InvalidOperationException("The Field's Alias name cannot be changed to " & Value & " as that name is already used for a field elsewhere in this table.")
                             End If
                         Next
 
@@ -595,8 +595,10 @@ Namespace Schema
 
                 ' Compares the joined text, so passing a new array with the same names changes
                 ' nothing and keeps the cache.
-                If newValue <> curValue Then
-                    If DataCol.ExtendedProperties.Contains("ComparisonTypeList") Then
+                If newValue <> curValue OrElse (Value Is Nothing AndAlso DataCol.ExtendedProperties.Contains("ComparisonTypeList")) Then
+                    If Value Is Nothing Then
+                        DataCol.ExtendedProperties.Remove("ComparisonTypeList")
+                    ElseIf DataCol.ExtendedProperties.Contains("ComparisonTypeList") Then
                         DataCol.ExtendedProperties.Item("ComparisonTypeList") = newValue
                     Else
                         DataCol.ExtendedProperties.Add("ComparisonTypeList", newValue)
