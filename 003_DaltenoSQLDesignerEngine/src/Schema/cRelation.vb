@@ -167,6 +167,7 @@ Namespace Schema
             ' Equal is the default, so it is kept by removing the entry rather than storing it.
             If value <> joinOperatorTypes.Equal Then
               _rel.ExtendedProperties(parentField) = value
+              ParentTable.Schema.NeedsSaving = True
             Else
               _rel.ExtendedProperties.Remove(parentField)
               ParentTable.Schema.NeedsSaving = True
