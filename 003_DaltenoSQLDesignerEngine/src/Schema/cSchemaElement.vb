@@ -182,7 +182,8 @@ Namespace Schema
 
             ''' <summary>
             ''' Two fields sort by DisplayOrder ascending, e.g. 2 against 5 gives -3. A group as x
-            ''' sorts before any non-group y. Every other pair compares equal.
+            ''' sorts before any non-group y, and a non-group x sorts after a group y. Every other
+            ''' pair compares equal.
             ''' </summary>
             Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
                 Dim SchX As cSchemaElement
@@ -203,6 +204,9 @@ Namespace Schema
                 ElseIf SchX.SchemaElementType = SchemaElementTypes.GroupElement AndAlso _
                         Not (SchY.SchemaElementType = SchemaElementTypes.GroupElement) Then
                     Return -1
+                ElseIf SchY.SchemaElementType = SchemaElementTypes.GroupElement AndAlso _
+                        Not (SchX.SchemaElementType = SchemaElementTypes.GroupElement) Then
+                    Return 1
                 End If
                 Return 0
             End Function
