@@ -185,6 +185,9 @@ Namespace Schema
                 If Len(newName) = 0 Then
                     If Me._tbl.ExtendedProperties.Contains("ActualTableName") Then
                         Me._tbl.ExtendedProperties.Remove("ActualTableName")
+                        If Not Me.NonPersistentTable Then
+                            Me.Schema.NeedsSaving = True
+                        End If
                     End If
                     If Me.TableUI IsNot Nothing Then
                         Me.TableUI.TableName = Me._tbl.TableName
@@ -207,7 +210,10 @@ Namespace Schema
 
         Public ReadOnly Property AliasName(ByVal WithDelimiters As Boolean) As String
             Get
-                Return DBDelim(Me._tbl.TableName, True, False)
+                If WithDelimiters Then
+                    Return DBDelim(Me._tbl.TableName, True, False)
+                End If
+                Return Me._tbl.TableName
             End Get
         End Property
 
