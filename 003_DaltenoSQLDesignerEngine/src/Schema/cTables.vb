@@ -81,8 +81,8 @@ Namespace Schema
             MyBase.List.Remove(Table)
             If S IsNot Nothing Then
                 S.NeedsSaving = True
+                S.RaiseSchemaTableRemoved()
             End If
-            S.RaiseSchemaTableRemoved()
         End Sub
 
         Public Shadows Sub Clear()
