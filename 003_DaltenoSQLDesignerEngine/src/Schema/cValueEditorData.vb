@@ -187,7 +187,7 @@ Public Class cValueEditorData
                 _Value = value
                 ' A blank or whitespace-only value removes this element before the stored string
                 ' is rebuilt, so the entry disappears from storage.
-                If Len(Trim(_Value)) = 0 Then _veData._propElements.RemoveAt(_veData._propElements.IndexOf(Me))
+                If Len(Trim(_Value)) = 0 AndAlso _veData._propElements.IndexOf(Me) >= 0 Then _veData._propElements.RemoveAt(_veData._propElements.IndexOf(Me))
                 Select Case PType
                     Case PropElementType.ValidationProp
                         _veData.ValueEditorValidationData = BuildParentString(PType)
