@@ -29,7 +29,9 @@ Namespace Editors
             MyBase.Format = DateTimePickerFormat.Short
             ' The width is measured from the first text in the short format, plus room for the
             ' dropdown button.
-            Width = CInt(CreateGraphics.MeasureString(Text, Font).Width) + 40 '+40 to accommodate the dropdown button
+            Using g As System.Drawing.Graphics = CreateGraphics()
+                Width = CInt(g.MeasureString(Text, Font).Width) + 40 '+40 to accommodate the dropdown button
+            End Using
         End Sub
 
 #Region " Properties "
@@ -103,6 +105,7 @@ Namespace Editors
         Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
             ' Focus loss commits only in this mode. In other modes the value stays pending until
             ' Enter or validation.
+            MyBase.OnLostFocus(e)
             If _endEditMode = EndEditModes.OnLostFocus Then Me.EndEdit()
         End Sub
 
