@@ -121,6 +121,7 @@ Namespace Editors
         End Property
 
         Protected Overrides Sub OnLostFocus(ByVal e As EventArgs)
+            MyBase.OnLostFocus(e)
             If _endEditMode = EndEditModes.OnLostFocus Then Me.EndEdit()
         End Sub
 
