@@ -202,6 +202,8 @@ Namespace Editors
 				Return True
 			End If
 
+			Return True
+
 		End Function
 
 		Public Overridable Function DoValidation() As Boolean
@@ -293,11 +295,13 @@ Namespace Editors
 			' editors end edits the same way as a single control.
 			AddHandler e.Control.LostFocus, AddressOf ChildLostFocus
 			AddHandler e.Control.Validating, AddressOf ChildValidating
+			MyBase.OnControlAdded(e)
 		End Sub
 
 		Protected Overrides Sub OnControlRemoved(e As System.Windows.Forms.ControlEventArgs)
 			RemoveHandler e.Control.LostFocus, AddressOf ChildLostFocus
 			RemoveHandler e.Control.Validating, AddressOf ChildValidating
+			MyBase.OnControlRemoved(e)
 		End Sub
 
 	End Class
