@@ -98,6 +98,8 @@ Namespace Editors
 
 			End Select
 
+			MyBase.OnKeyDown(e)
+
 		End Sub
 
 		Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
@@ -214,6 +216,7 @@ Namespace Editors
 			If (_endEditMode = Global.Dalteno.SQLDesigner.Engine.Common.EndEditModes.OnLostFocus) Then
 				EndEdit()
 			End If
+			MyBase.OnLostFocus(e)
 		End Sub
 
 		Protected Overrides Sub OnValidating(e As System.ComponentModel.CancelEventArgs)
@@ -222,6 +225,7 @@ Namespace Editors
 					e.Cancel = True
 				End If
 			End If
+			MyBase.OnValidating(e)
 		End Sub
 
 		Public Function EndEdit() As Boolean Implements Engine.Common.ICustomEditor.EndEdit
@@ -255,6 +259,8 @@ Namespace Editors
 
 			End If
 
+			Return True
+
 		End Function
 
 		Public Sub CancelEdit() Implements Engine.Common.ICustomEditor.CancelEdit
@@ -263,7 +269,8 @@ Namespace Editors
 			' the cancel.
 			If Not _editorFinished Then
 				_editorFinished = True
-				MyBase.Text = _originalValue
+				' The setter puts the mask back and the condition's stored value in it.
+				Me.Condition = _condition
 				RaiseEvent EditFinished(Me)
 				_editorFinished = False
 			End If
