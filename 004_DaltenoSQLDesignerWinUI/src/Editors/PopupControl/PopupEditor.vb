@@ -404,7 +404,7 @@ Namespace Editors.PopupControl
     Protected Friend Sub OnCloseUp(ByVal e As CancelEventArgs)
 
         ' When the popup refuses validation, CloseUp is not raised and the text is not refreshed.
-        If _popup.DoValidation = False Then
+        If _popup Is Nothing OrElse _popup.DoValidation = False Then
             Exit Sub
         End If
 
