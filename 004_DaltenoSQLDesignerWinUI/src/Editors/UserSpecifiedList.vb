@@ -89,7 +89,7 @@ Namespace Editors
                             Dim idx As Integer
                             Dim itemIndex As Integer
                             For Each row As DataRowView In _DataSource
-                                idx = Array.IndexOf(_value, CStr(row(valMember)))
+                                idx = Array.IndexOf(_value, NullCorrect(row(valMember)))
                                 If idx > -1 Then
                                     ' Assumes list items appear in the same order as the rows of
                                     ' _DataSource, because itemIndex counts rows rather than
@@ -189,7 +189,7 @@ Namespace Editors
             If msg.Msg = 256 AndAlso keyData = Keys.Tab Then
                 KeyDownHandler(Me, New KeyEventArgs(keyData))
             End If
-            MyBase.ProcessCmdKey(msg, keyData)
+            Return MyBase.ProcessCmdKey(msg, keyData)
         End Function
     End Class
 
