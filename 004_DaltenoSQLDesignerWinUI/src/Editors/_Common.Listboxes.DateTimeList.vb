@@ -154,7 +154,7 @@ Public Class DateTimeListBase
         If msg.Msg = &H100 Then
             If keyData = Keys.Tab Then KeyDownHandler(Me, New KeyEventArgs(keyData))
         End If
-        MyBase.ProcessCmdKey(msg, keyData)
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
     ''' <summary>
