@@ -104,6 +104,7 @@ Public Class MultiSelectListEditor
                 End If
                 _condition.EditorDisplayText = msl.DisplayValueArray
             Else
+                _editorFinished = False
                 Return False
             End If
         End If
