@@ -150,7 +150,7 @@ Public Class UISettings
                 End If
             End If
             ' An empty document, whether new or loaded from an empty file, gets the root element
-            ' so that SelectNodes and SetSetting's ChildNodes(0) have a parent to work with.
+            ' so that SelectNodes and SetSetting's DocumentElement have a parent to work with.
             If Instance.Settings.ChildNodes.Count = 0 Then
                 Instance.Settings.AppendChild(Instance.Settings.CreateElement(RootNode))
             End If
@@ -202,9 +202,9 @@ Public Class UISettings
     ''' <param name="Value">The value of the se ting as a string</param>
     ''' -----------------------------------------------------------------------------
     Public Shared Sub SetSetting(ByVal ID As String, ByVal Value As String)
-        ' This uses Instance.Settings without creating it. At least one GetSetting call must have
-        ' run on the current instance first.
+        ' When Instance.Settings has not been created yet, GetSetting is called first to build it.
         If Instance IsNot Nothing Then
+            If Instance.Settings Is Nothing Then GetSetting(ID)
             Dim Nodes As XmlNodeList = Instance.Settings.SelectNodes(String.Concat("/SQLDesignerGUI/", ID))
             If Nodes.Count > 0 Then
                 ' When the element already exists, only the first match is updated, which mirrors
@@ -213,13 +213,14 @@ Public Class UISettings
             Else
                 Dim NewSetting As XmlNode = Instance.Settings.CreateElement(ID)
                 NewSetting.InnerText = Value
-                Instance.Settings.ChildNodes(0).AppendChild(NewSetting)
+                Instance.Settings.DocumentElement.AppendChild(NewSetting)
             End If
             ' With caching on, the change is only marked as dirty and stays in memory until Flush
             ' or the last CloseSurface.
             If Instance._CacheChanges Then
                 Instance.Dirty = True
             Else
+                Instance.Dirty = True
                 Flush()
             End If
         Else
