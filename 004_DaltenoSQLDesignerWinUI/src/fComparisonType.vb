@@ -163,7 +163,7 @@ Public Class fComparisonType
         UpdateEntryData(False)
 
         If e.Button.Equals(btn_NewOperator) Then 'New
-            Dim NewCompType As New cComparisonType(False, "New Comparison", _schema.ComparisonTypes)
+            Dim NewCompType As New cComparisonType(btn_Global.Pushed AndAlso Not btn_Schema.Pushed, "New Comparison", _schema.ComparisonTypes)
             _schema.ComparisonTypes.Add(NewCompType)
             lst_OperatorList.Items.Add(New CommonUI.ListBoxMember(NewCompType, NewCompType.ComparisonTypeName))
             lst_OperatorList.SelectedIndex = lst_OperatorList.Items.Count - 1
@@ -172,6 +172,7 @@ Public Class fComparisonType
         ElseIf e.Button.Equals(btn_DeleteOperator) Then 'Delete
             If lst_OperatorList.SelectedIndex >= 0 Then
                 _schema.ComparisonTypes.Remove(CType(CType(lst_OperatorList.SelectedItem, CommonUI.ListBoxMember).ValueMember, cComparisonType))
+                _currentCT = Nothing
                 lst_OperatorList.Items.RemoveAt(lst_OperatorList.SelectedIndex)
                 ' Rebuilding the list leaves nothing selected after a delete.
                 LoadListBox()
@@ -346,7 +347,7 @@ Public Class fComparisonType
                 If allIndicaesDontMatch Then
                     clb_AppliesTo.SetItemChecked(0, False)
                 Else
-                    clb_AppliesTo.SetItemChecked(0, True)
+                    clb_AppliesTo.SetItemChecked(0, e.NewValue = CheckState.Checked)
                 End If
             End If
 
