@@ -6,8 +6,8 @@ Public Class fDBParamSpec
 
     ''' <summary>
     ''' The cell that was current before the latest CurrentCellChanged. The handler reads the
-    ''' previous cell's row and column from it, so it must be updated only at the end of that
-    ''' handler.
+    ''' previous cell's row and column from it, so it must be updated only after that handler
+    ''' has read it.
     ''' </summary>
     Dim _lastGridCell As DataGridCell
 
@@ -71,7 +71,7 @@ Public Class fDBParamSpec
 
     Private Sub CellDisableProc(ByVal sender As Object, ByVal e As CustomBooleanCol.DataGridDisableCellEventArgs)
         ' A Null cell holding DBNull is not editable. True or False is.
-        If dg_Param.Item(_lastGridCell.RowNumber, 2) Is DBNull.Value Then
+        If dg_Param.Item(e.Row, 2) Is DBNull.Value Then
             e.Enabled = False
         Else
             e.Enabled = True
@@ -90,7 +90,10 @@ Public Class fDBParamSpec
 
         ' Lets see if we are coming out of the last row, and that therefore
         ' we don't want to excute this handler
-        If _lastGridCell.RowNumber >= CType(dg_Param.DataSource, DataView).Table.Rows.Count Then Exit Sub
+        If _lastGridCell.RowNumber >= CType(dg_Param.DataSource, DataView).Table.Rows.Count Then
+            _lastGridCell = dg_Param.CurrentCell
+            Exit Sub
+        End If
 
         ' Determine if we are recursing ...
         If Not dg_Param.Tag Is Nothing Then Exit Sub
@@ -149,7 +152,7 @@ Public Class fDBParamSpec
     Private Sub dg_Param_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles dg_Param.KeyPress
         ' Space toggles the Null box. When the box becomes ticked, the value on the row recorded
         ' in _lastGridCell is cleared.
-        If dg_Param.CurrentCell.ColumnNumber = 2 AndAlso e.KeyChar = Chr(Keys.Space) Then
+        If dg_Param.CurrentCell.ColumnNumber = 2 AndAlso e.KeyChar = Chr(Keys.Space) AndAlso dg_Param.Item(dg_Param.CurrentCell.RowNumber, dg_Param.CurrentCell.ColumnNumber) IsNot DBNull.Value Then
             dg_Param.Item(dg_Param.CurrentCell.RowNumber, dg_Param.CurrentCell.ColumnNumber) = Not CType(dg_Param.Item(dg_Param.CurrentCell.RowNumber, dg_Param.CurrentCell.ColumnNumber), Boolean)
             If CType(dg_Param.Item(dg_Param.CurrentCell.RowNumber, dg_Param.CurrentCell.ColumnNumber), Boolean) Then
                 dg_Param.Item(_lastGridCell.RowNumber, 1) = DBNull.Value
@@ -161,7 +164,7 @@ Public Class fDBParamSpec
     ''' A left click in the Null column toggles it the same way Space does.
     ''' </summary>
     Private Sub dg_Param_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles dg_Param.MouseUp
-        If dg_Param.CurrentCell.ColumnNumber = 2 AndAlso e.Button = MouseButtons.Left Then
+        If dg_Param.CurrentCell.ColumnNumber = 2 AndAlso e.Button = MouseButtons.Left AndAlso dg_Param.Item(dg_Param.CurrentCell.RowNumber, dg_Param.CurrentCell.ColumnNumber) IsNot DBNull.Value Then
             dg_Param.Item(dg_Param.CurrentCell.RowNumber, dg_Param.CurrentCell.ColumnNumber) = Not CType(dg_Param.Item(dg_Param.CurrentCell.RowNumber, dg_Param.CurrentCell.ColumnNumber), Boolean)
             If CType(dg_Param.Item(dg_Param.CurrentCell.RowNumber, dg_Param.CurrentCell.ColumnNumber), Boolean) Then
                 dg_Param.Item(_lastGridCell.RowNumber, 1) = DBNull.Value
