@@ -45,7 +45,7 @@ Public Class fFieldComparisonsEditor
             ' Stored names that are not among the defaults are not checked, so the lengths differ
             ' and the dialog opens already dirty. Only presence and length are compared, not the
             ' names.
-            If (_defChoices Is Nothing AndAlso _NewList IsNot Nothing) OrElse
+            If (_defChoices Is Nothing AndAlso _NewList IsNot Nothing AndAlso _NewList.Length <> _defCollection.Count) OrElse
             (_defChoices IsNot Nothing AndAlso _NewList Is Nothing) OrElse
             (_defChoices IsNot Nothing AndAlso _NewList IsNot Nothing AndAlso _defChoices.Length <> _NewList.Length) Then _dirty = True
         End Set
