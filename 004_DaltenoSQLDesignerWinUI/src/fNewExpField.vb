@@ -75,9 +75,9 @@ Public Class fNewExpField
 			'Check to see if any other field has this same name in this table. (Duplicate fields or field and column names
 			'not allowed).
 			For Each fld As Schema.cField In _table.Fields
-				' This is a prefix match, so an entered name "Total" clashes with an existing
-				' "TotalCost".
-				If fld.FieldName.Trim().StartsWith(txt_ColumnName.Text.Trim()) Then
+				' This is an exact match on the trimmed names, so "Total" does not clash with an
+				' existing "TotalCost".
+				If fld.FieldName.Trim() = txt_ColumnName.Text.Trim() Then
 					strValidationErrors &= String.Format("A field with the specified Field Name already exists in the '{0}' table.", _
 											_table.AliasName) & vbCrLf
 				End If
@@ -86,7 +86,7 @@ Public Class fNewExpField
 
 		If Len(txt_DisplayName.Text.Trim) > 0 Then
 			For Each fld As Dalteno.SQLDesigner.Engine.Schema.cField In _table.Fields
-				If fld.DisplayName.Trim.StartsWith(txt_DisplayName.Text.Trim()) Then
+				If fld.DisplayName.Trim = txt_DisplayName.Text.Trim() Then
 					strValidationErrors &= String.Format("A field with the specified Display Name already exists as '{0}' in table '{1}'.", _
 										fld.FieldName, _table.AliasName) & vbCrLf
 				End If
@@ -135,6 +135,8 @@ Public Class fNewExpField
 
 		'Add it to the table UI
 		fld.Table.TableUI.AddField(fld)
+
+		_field = fld
 
 	End Sub
 
