@@ -67,11 +67,17 @@ Public Class fRegexEditor
     End Sub
 
     Private Sub txt_Description_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Description.TextChanged
-        If Not _ChangingIndex Then btn_Update.Enabled = True
+        If Not _ChangingIndex Then
+            btn_Update.Enabled = True
+            _ChangesMade = True
+        End If
     End Sub
 
     Private Sub txt_Value_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Value.TextChanged
-        If Not _ChangingIndex Then btn_Update.Enabled = True
+        If Not _ChangingIndex Then
+            btn_Update.Enabled = True
+            _ChangesMade = True
+        End If
     End Sub
 
     Private Sub btn_Update_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Update.Click
@@ -170,7 +176,7 @@ Public Class fRegexEditor
             ' Yes saves through Update, Cancel keeps the form open, No closes without saving.
             Select Case System.Windows.Forms.MessageBox.Show("You have unsaved changes to the currently selected Regular Expression. Do you wish to save your changes first ?", "Save Changes", System.Windows.Forms.MessageBoxButtons.YesNoCancel, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
                 Case System.Windows.Forms.DialogResult.Yes
-                    btn_Update_Click(Nothing, Nothing)
+                    If lst_RegexList.SelectedIndex >= 0 Then btn_Update_Click(Nothing, Nothing)
                 Case System.Windows.Forms.DialogResult.Cancel
                     e.Cancel = True
             End Select
