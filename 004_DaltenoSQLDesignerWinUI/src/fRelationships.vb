@@ -116,15 +116,25 @@ Public Class fRelationships
             ' Create the data row to be added to the datatable
             row = _JoinInfo.NewRow
 
-            row.Item("Parent") = _ParentField.FieldName
+            ' The field goes under the column of its own table and is matched against the other table.
+            Dim FieldCol As String = "Parent"
+            Dim OtherCol As String = "Child"
+            Dim OtherTable As Dalteno.SQLDesigner.Engine.Schema.cTable = _ChildTable
+            If Not _ParentField.Table Is _ParentTable Then
+                FieldCol = "Child"
+                OtherCol = "Parent"
+                OtherTable = _ParentTable
+            End If
+
+            row.Item(FieldCol) = FieldNameInUse(_ParentField)
             row.Item("Operator") = "="
 
-            ' The child field is matched by name, ignoring case. With no match Child stays empty
+            ' The other table's field is matched by name, ignoring case. With no match it stays empty
             ' and the grid shows "Select Field". With several matches the last one wins.
-            For Each fld As Dalteno.SQLDesigner.Engine.Schema.cField In _ChildTable.Fields
+            For Each fld As Dalteno.SQLDesigner.Engine.Schema.cField In OtherTable.Fields
                 If fld.FieldName.ToLower = _ParentField.FieldName.ToLower Then
 
-                    row.Item("Child") = fld.FieldName
+                    row.Item(OtherCol) = FieldNameInUse(fld)
                 End If
             Next
 
@@ -324,8 +334,8 @@ Public Class fRelationships
             Dim Operators(_JoinInfo.Rows.Count - 1) As Dalteno.SQLDesigner.Engine.Common.joinOperatorTypes
 
             For i As Integer = 0 To _JoinInfo.Rows.Count - 1
-                ParentFields(i) = FindFieldUsingDisplayName(CType(_JoinInfo.Rows(i).Item("Parent"), String), _ParentTable)
-                ChildFields(i) = FindFieldUsingDisplayName(CType(_JoinInfo.Rows(i).Item("Child"), String), _ChildTable)
+                ParentFields(i) = FindFieldUsingDisplayName(Convert.ToString(_JoinInfo.Rows(i).Item("Parent")), _ParentTable)
+                ChildFields(i) = FindFieldUsingDisplayName(Convert.ToString(_JoinInfo.Rows(i).Item("Child")), _ChildTable)
                 Operators(i) = OperatorStringToEnum(CType(_JoinInfo.Rows(i).Item("Operator"), String))
             Next
 
