@@ -220,6 +220,8 @@ Public Class fSchema
         If Not ds Is Nothing Then ds.Dispose()
       End Try
 
+    Else
+      ofd.Dispose()
     End If
 
 
