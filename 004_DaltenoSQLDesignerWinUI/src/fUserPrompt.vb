@@ -51,6 +51,7 @@ Public Class fUserPrompt
                 Valid = Valid And DirectCast(Cntrl, uPromptValueEntry).SaveEditors()
             End If
         Next
+        If Not Valid Then Exit Sub
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Hide()
     End Sub
@@ -84,7 +85,7 @@ Public Class fUserPrompt
         ' leaves the editors in use.
         If e.Cancel = False Then
             'Subsequently, As this doesn't happen in the CmdButPush section, we must do it here.
-            For Each Cntrl As Control In Controls
+            For Each Cntrl As Control In pnl_Main.Controls
                 If TypeOf Cntrl Is uPromptValueEntry Then
                     Dim cPrompt As uPromptValueEntry = Cntrl
                     For ctrlIndex = 0 To cPrompt.EditorControlCount - 1
@@ -193,7 +194,9 @@ Public Class fUserPrompt
             f.ShowDialog()
             ' True is returned only for OK, which includes answering Yes to the close-box
             ' question. Cancel, Abort and No all return False.
-            Return (f.DialogResult = System.Windows.Forms.DialogResult.OK)
+            Dim Result As Boolean = (f.DialogResult = System.Windows.Forms.DialogResult.OK)
+            f.Dispose()
+            Return Result
         End If
     End Function
 End Class
