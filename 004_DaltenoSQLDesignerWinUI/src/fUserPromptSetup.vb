@@ -22,14 +22,15 @@ Public Class fUserPromptSetup
   ''' Value is overwritten only when the result is OK.
   ''' </summary>
   Public Overloads Shared Function ShowForm(ByRef Value As String) As DialogResult
-    Dim frm As New fUserPromptSetup
-    frm._InitialValue = Value
-    frm.txt_Prompt.Text = Value
-    frm.ShowDialog()
-    If frm.DialogResult = DialogResult.OK Then
-      Value = frm.txt_Prompt.Text
-    End If
-    Return frm.DialogResult
+    Using frm As New fUserPromptSetup
+      frm._InitialValue = Value
+      frm.txt_Prompt.Text = Value
+      frm.ShowDialog()
+      If frm.DialogResult = DialogResult.OK Then
+        Value = frm.txt_Prompt.Text
+      End If
+      Return frm.DialogResult
+    End Using
   End Function
 
   ''' <summary>
