@@ -92,8 +92,8 @@ Public Class fValueFunctionEditor
         _dtComp.Columns.Add("ComparisonTypeName", GetType(System.String))
         _dtComp.Columns.Add("DisplayName", GetType(System.String))
         _dtComp.Columns(0).Caption = "Use"
-        _dtComp.Columns(0).Caption = "Comparison Type"
-        _dtComp.Columns(0).Caption = "Display Names"
+        _dtComp.Columns(1).Caption = "Comparison Type"
+        _dtComp.Columns(2).Caption = "Display Names"
         _dtComp.DefaultView.AllowNew = False
 
         _GridCompDV = New DataView(_dtComp)
@@ -140,9 +140,8 @@ Public Class fValueFunctionEditor
             ' count.
             nud_NumTokens.Tag = 0
             nud_NumTokens.Value = ValueFunction.ValueScriptCount
-            ' With the Tag cleared, nud_NumTokens_ValueChanged ignores later changes until the Tag
-            ' is set again.
-            nud_NumTokens.Tag = Nothing
+            ' The Tag stays set, so later changes made by the user still resize the token table.
+            nud_NumTokens.Tag = 1
         End If
 
         If nud_NumTokens.Value > 0 Then
@@ -324,17 +323,17 @@ Public Class fValueFunctionEditor
             _schema.ValueFunctions.Add(vf)
             vf.SQLDesignerScript = True
 
-            ' Setting the Tag first means selecting the new item skips the validation and reload
-            ' in SelectedIndexChanged.
+            ' The Tag is set only while the item is added. Selecting the new item then runs the
+            ' validation and reload in SelectedIndexChanged.
             lst_FunctionList.Tag = 0
             lst_FunctionList.Items.Add(New CommonUI.ListBoxMember(vf, vf.TokenName))
-            lst_FunctionList.SelectedIndex = lst_FunctionList.Items.Count - 1
             lst_FunctionList.Tag = Nothing
+            lst_FunctionList.SelectedIndex = lst_FunctionList.Items.Count - 1
 
             txt_FunctionName.Focus()
             txt_FunctionName.SelectAll()
 
-        ElseIf e.Button.Equals(btn_DeleteFunction) Then
+        ElseIf e.Button.Equals(btn_DeleteFunction) AndAlso Not lst_FunctionList.SelectedItem Is Nothing Then
             _schema.ValueFunctions.RemoveAt(_schema.ValueFunctions.IndexOf(DirectCast(DirectCast(lst_FunctionList.SelectedItem, CommonUI.ListBoxMember).ValueMember, cValueFunction)))
 
             lst_FunctionList.Tag = 0
@@ -368,6 +367,9 @@ Public Class fValueFunctionEditor
                 MsgBox("Sorry, could not copy the Comparison Operator.", MsgBoxStyle.Exclamation)
             End Try
         ElseIf e.Button.Equals(btn_Save) Then
+            If Not _currentVF Is Nothing Then
+                GetUIfields(_currentVF)
+            End If
             SaveChanges()
         End If
     End Sub
@@ -499,7 +501,7 @@ Public Class fValueFunctionEditor
         If ValidateData(_currentVF) Then
             'Set dialog result OK.  nothing else to do
             Me.DialogResult = DialogResult.OK
-            UpdateEntryData(False)
+            UpdateEntryData(True)
 
             SaveChanges()
 
@@ -597,7 +599,7 @@ Public Class fValueFunctionEditor
                     If nCtr <> e.Index Then
                         ' ItemCheck fires before the clicked item changes, so the clicked item's
                         ' new state comes from e.NewValue and not from GetItemChecked.
-                        If clb_AppliesToDataTypes.GetItemChecked(nCtr) <> (e.NewValue = CheckState.Checked) Then
+                        If e.NewValue <> CheckState.Checked OrElse Not clb_AppliesToDataTypes.GetItemChecked(nCtr) Then
                             'Uncheck Select All - a false was found
                             bFoundSelect = True
                             Exit For
