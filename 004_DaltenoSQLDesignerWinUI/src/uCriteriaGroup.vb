@@ -61,7 +61,10 @@ Public Class uCriteriaGroup
         Else
             ' Otherwise (e.g. keyboard activation), this is the pixel width of the text before the
             ' link, so the menu can open below the start of the link.
-            Dim x As Integer = CInt(lnk_BannerText.CreateGraphics().MeasureString(lnk_BannerText.Text.Substring(0, lnk_BannerText.Links(0).Start), lnk_BannerText.Font).Width)
+            Dim x As Integer
+            Using g As Graphics = lnk_BannerText.CreateGraphics()
+                x = CInt(g.MeasureString(lnk_BannerText.Text.Substring(0, lnk_BannerText.Links(0).Start), lnk_BannerText.Font).Width)
+            End Using
 
             cm_GroupBehavior.Show(lnk_BannerText, lnk_BannerText.PointToClient(Me.PointToScreen(New Point(x, lnk_BannerText.Bottom))))
         End If
