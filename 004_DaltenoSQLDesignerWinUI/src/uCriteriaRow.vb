@@ -190,7 +190,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
         If AtPos = 1 Then
             Select Case LCase(Mid(fmt, 1, 2))
                 Case "@1", "@2", "@3", "@4", "@5", "@6", "@7", "@8", "@9"
-                    GetNextConditionValuePart = GetValueLinkLabel(Me.Engine, CommonUI.ValueTemplatePart.ValueItem, CInt(Mid(fmt, 2, 2)))
+                    GetNextConditionValuePart = GetValueLinkLabel(Me.Engine, CommonUI.ValueTemplatePart.ValueItem, CInt(Mid(fmt, 2, 1)))
                 Case "@l"
                     GetNextConditionValuePart = GetValueLinkLabel(Me.Engine, CommonUI.ValueTemplatePart.ValueList, 0)
                 Case Else
@@ -198,8 +198,10 @@ Imports Dalteno.SQLDesigner.Engine.Schema
                     AtPos = fmt.IndexOf("@") + 1
                     If AtPos > 0 Then
                         GetNextConditionValuePart = GetValueLinkLabel(Me.Engine, CommonUI.ValueTemplatePart.TextPart, 0, "@" & Mid$(fmt, 1, AtPos - 1))
-                        fmt = Mid(fmt, AtPos - 1)
-                    ElseIf AtPos = -1 Then
+                        fmt = Mid(fmt, AtPos)
+                        ' fmt now starts at the next "@", so the two-character drop below is skipped.
+                        Exit Function
+                    ElseIf AtPos = 0 Then
                         GetNextConditionValuePart = GetValueLinkLabel(Me.Engine, CommonUI.ValueTemplatePart.TextPart, 0, "@" & fmt)
                         fmt = String.Empty
                     Else
