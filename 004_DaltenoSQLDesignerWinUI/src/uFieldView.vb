@@ -400,7 +400,7 @@ Partial Public Class uFieldView
                 ' a segment can resolve to a deeper node of the same name.
                 rtNode = FindNodeByName(nodeArray(j), currentCollection, SchemaElementTypes.TableElement)
                 If rtNode Is Nothing Then
-                    rtNode = New System.Windows.Forms.TreeNode(nodeArray(j))
+                    rtNode = New System.Windows.Forms.TreeNode(nodeArray(j), ParentClosedNodeImageIndex, ParentClosedNodeImageIndex)
                     If index > -1 Then
                         currentCollection.Insert(index, rtNode)
                     Else
@@ -873,6 +873,7 @@ Partial Public Class uFieldView
     ''' _nodemap changes.
     ''' </summary>
     Private Sub tvw_Fields_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles tvw_Fields.DragOver
+        Dim mygraphic As System.Drawing.Graphics = Nothing
         Try
             ' _insertmode starts True on every pass and only the insert-into branch clears it. A
             ' drop is therefore positional unless the last pass showed the into arrow.
@@ -972,7 +973,7 @@ Partial Public Class uFieldView
                     ' Markers start this far left of the node text so that they line up under the
                     ' icon. With the 16-pixel images this is 16 + 8 = 24 pixels.
                     Dim firstnodeawaySpacing As Integer = tvw_Fields.ImageList.Images(targetNode.ImageIndex).Size.Width + 8 'icon size + padding
-                    Dim mygraphic As System.Drawing.Graphics = tvw_Fields.CreateGraphics
+                    mygraphic = tvw_Fields.CreateGraphics
                     'Get the node that we are pointing at
                     'so if you are dragging over a folder and your mouse pointer 
                     'is above or below a certain point then 
@@ -1019,6 +1020,7 @@ Partial Public Class uFieldView
 
                             Dim mypen As System.Drawing.Pen = New Pen(Color.Black, 2)
                             mygraphic.DrawLine(mypen, New System.Drawing.Point(strtpointX, targetNode.Bounds.Top), New System.Drawing.Point(endpointX, targetNode.Bounds.Top))
+                            mypen.Dispose()
                         Else
                             'Insert after
                             _insertbefore = False
@@ -1092,6 +1094,7 @@ Partial Public Class uFieldView
 
                             Dim mypen As System.Drawing.Pen = New Pen(Color.Black, 2)
                             mygraphic.DrawLine(mypen, New System.Drawing.Point(strtpointX, targetNode.Bounds.Bottom), New System.Drawing.Point(endpointX, targetNode.Bounds.Bottom))
+                            mypen.Dispose()
                         End If
                     Else 'We have a folder node
                         ' A folder row splits in thirds. The upper third inserts before it. The
@@ -1134,6 +1137,7 @@ Partial Public Class uFieldView
 
                             Dim mypen As System.Drawing.Pen = New Pen(Color.Black, 2)
                             mygraphic.DrawLine(mypen, New System.Drawing.Point(strtpointX, targetNode.Bounds.Top), New System.Drawing.Point(endpointX, targetNode.Bounds.Top))
+                            mypen.Dispose()
                         Else
                             If Not targetNode.Parent Is Nothing AndAlso targetNode.Index = 0 AndAlso vertpoint > (targetNode.Bounds.Height - (targetNode.Bounds.Height / 3)) Then
                                 'Insert After
@@ -1172,6 +1176,7 @@ Partial Public Class uFieldView
 
                                 Dim mypen As System.Drawing.Pen = New Pen(Color.Black, 2)
                                 mygraphic.DrawLine(mypen, New System.Drawing.Point(strtpointX, targetNode.Bounds.Bottom), New System.Drawing.Point(endpointX, targetNode.Bounds.Bottom))
+                                mypen.Dispose()
                             Else
                                 'Insert Into
                                 While Not ptrTarget Is Nothing
@@ -1228,6 +1233,7 @@ Partial Public Class uFieldView
 
                                     Dim mypen As System.Drawing.Pen = New Pen(Color.Black, 2)
                                     mygraphic.DrawLine(mypen, New System.Drawing.Point(strtpointX, targetNode.Bounds.Bottom), New System.Drawing.Point(endpointX, targetNode.Bounds.Bottom))
+                                    mypen.Dispose()
                                 Else
                                     ' Clearing _insertmode and setting _insertinto makes
                                     ' tvw_Fields_DragDrop add the node as a child of this folder.
@@ -1248,6 +1254,7 @@ Partial Public Class uFieldView
             ' This runs on every exit path, including the early returns, so the tree keeps
             ' scrolling while the cursor sits near its top or bottom edge.
             ScrollTreeView(e.X, e.Y)
+            If mygraphic IsNot Nothing Then mygraphic.Dispose()
         End Try
     End Sub
 
