@@ -138,12 +138,12 @@ Public Class uGroupBase
             ' Only direct uRowBase rows follow the index; nested groups keep their own.
             If Me._engine.ParentUI IsNot Nothing Then
                 Me.pnl_Indent.BackColor = CType(Me._engine.ParentUI, Control).BackColor
-                For i As Int32 = 0 To Me.Rows.Count - 1
-                    If TypeOf (Me.Rows(i)) Is uRowBase Then
-                        CType(Me.Rows(i), uRowBase).BackColorIndex = Value
-                    End If
-                Next
             End If
+            For i As Int32 = 0 To Me.Rows.Count - 1
+                If TypeOf (Me.Rows(i)) Is uRowBase Then
+                    CType(Me.Rows(i), uRowBase).BackColorIndex = Value
+                End If
+            Next
         End Set
     End Property
 
