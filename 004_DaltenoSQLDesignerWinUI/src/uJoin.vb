@@ -230,7 +230,7 @@ Imports Dalteno.SQLDesigner.Engine.Schema
     Public Property EnableContextMenu() As Boolean
         Get
             ' This is also False whenever the panel is read-only, whatever value was set.
-            Return _enableContextMenu AndAlso (SchemaPanel.ReadOnly = False)
+            Return _enableContextMenu AndAlso (SchemaPanel Is Nothing OrElse SchemaPanel.ReadOnly = False)
         End Get
         Set(ByVal Value As Boolean)
             _enableContextMenu = Value
@@ -296,18 +296,22 @@ Imports Dalteno.SQLDesigner.Engine.Schema
             ' A handler returning True replaces the built-in menu. The screen point comes from
             ' pic_Join, which fills this control from (0,0), so Location is also valid relative to
             ' Me.
-            If SchemaPanel.RaiseSchemaElementContextMenuRequestEvent(_relation, pic_Join.PointToScreen(Location)) = False Then
+            If SchemaPanel Is Nothing OrElse SchemaPanel.RaiseSchemaElementContextMenuRequestEvent(_relation, pic_Join.PointToScreen(Location)) = False Then
                 cm_Context.Show(Me, Location)
             End If
         End If
     End Sub
 
     Private Sub pic_Join_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles pic_Join.MouseEnter
-        SchemaPanel.RaiseSchemaElementMouseHoverEvent(_relation, Control.MousePosition)
+        If SchemaPanel IsNot Nothing Then
+            SchemaPanel.RaiseSchemaElementMouseHoverEvent(_relation, Control.MousePosition)
+        End If
     End Sub
 
     Private Sub pic_Join_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles pic_Join.MouseLeave
-        SchemaPanel.RaiseSchemaElementMouseHoverEvent(Control.MousePosition)
+        If SchemaPanel IsNot Nothing Then
+            SchemaPanel.RaiseSchemaElementMouseHoverEvent(Control.MousePosition)
+        End If
     End Sub
     ' *** Event Procedures ***
 
