@@ -105,8 +105,8 @@ Public Class uPromptValueEntry
                         Dim ctl As Label = New Label
                         If idx > 0 Then
                             ctl.Text = " @" & Mid$(fmt, 1, idx - 1) & Space(1)
-                            fmt = Mid$(fmt, idx - 1)
-                        ElseIf idx = -1 Then
+                            fmt = Mid$(fmt, idx)
+                        Else
                             ctl.Text = " @" & fmt & Space(1)
                             fmt = String.Empty
                         End If
@@ -115,6 +115,7 @@ Public Class uPromptValueEntry
                         pnl_ValuesArea.Controls.Add(ctl)
                         ctl.Dock = DockStyle.Left
                         ctl.BringToFront()
+                        Exit Sub
                 End Select
                 ' Drop the two-character token just handled.
                 If Len(fmt) > 2 Then
