@@ -209,6 +209,8 @@ Public Class uPropertyWindow
             ' Set only after the first Expand, so that resize is never written back. Without
             ' UISettings this stays False and widths are never saved.
             _controlLoaded = True
+        Else
+            _ExpandedWidth = Me.Width
         End If
 
 
@@ -220,6 +222,7 @@ Public Class uPropertyWindow
             'not just expanded or contracted
             If Me.Width > 30 AndAlso Me.Width <> CInt("0" & UISettings.GetSetting("PropertyWindowWidth")) Then
                 UISettings.SetSetting("PropertyWindowWidth", CStr(Me.Width))
+                _ExpandedWidth = Me.Width
 
             End If
         End If
