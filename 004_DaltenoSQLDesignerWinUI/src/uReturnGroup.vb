@@ -230,7 +230,10 @@ Partial Public Class uReturnGroup
             cm_GroupBehavior.Show(lnk_BannerText, lnk_BannerText.PointToClient(Cursor.Position))
         Else
             'Determine where the first link area starts to measure the location where the menu should show.
-            Dim hackX As Integer = CInt(Me.lnk_BannerText.CreateGraphics.MeasureString(Me.lnk_BannerText.Text.Substring(0, Me.lnk_BannerText.Links.Item(0).Start), Me.lnk_BannerText.Font).Width)
+            Dim hackX As Integer
+            Using g As System.Drawing.Graphics = Me.lnk_BannerText.CreateGraphics
+                hackX = CInt(g.MeasureString(Me.lnk_BannerText.Text.Substring(0, Me.lnk_BannerText.Links.Item(0).Start), Me.lnk_BannerText.Font).Width)
+            End Using
             cm_GroupBehavior.Show(lnk_BannerText, lnk_BannerText.PointToClient(Me.PointToScreen(New Point(hackX, Me.lnk_BannerText.Bottom))))
         End If
     End Sub
@@ -329,7 +332,7 @@ Partial Public Class uReturnGroup
                     ' and "150%" is rejected.
                     Dim numValue As Integer = -1
                     Dim toEvaluate As String = val.Substring(0, PercentIndex)
-                    If IsNumeric(toEvaluate) Then
+                    If IsNumeric(toEvaluate) AndAlso CDbl(toEvaluate) <= 100 AndAlso CDbl(toEvaluate) >= Integer.MinValue Then
                         numValue = CInt(toEvaluate)
                     End If
                     If numValue = -1 OrElse numValue > 100 Then
