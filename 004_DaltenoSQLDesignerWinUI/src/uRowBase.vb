@@ -141,8 +141,10 @@ Partial Public Class uRowBase
                 SetBGInvalid()
             Else
                 ' Re-assigning the stored index runs its setter again now that the invalid
-                ' flag is cleared, which restores the group colour.
+                ' flag is cleared, which restores the group colour; a selected row takes the
+                ' selected-row colour.
                 Me.BackColorIndex = Me.BackColorIndex
+                If _selected Then Me.BackColor = DesignControl.SelectedRowColor
             End If
         End Set
     End Property
