@@ -10,6 +10,7 @@ Namespace Global.System.Data.OleDb
 
     Friend NotInheritable Class OleDbSchemaGuid
         Public Shared ReadOnly Tables As New Guid("c8b52229-5cf3-11ce-ade5-00aa0044773d")
+        Public Shared ReadOnly Procedures As New Guid("c8b522b5-5cf3-11ce-ade5-00aa0044773d")
         Public Shared ReadOnly Procedure_Parameters As New Guid("c8b522b8-5cf3-11ce-ade5-00aa0044773d")
     End Class
 
@@ -53,6 +54,9 @@ Namespace Global.System.Data.OleDb
             If schema = OleDbSchemaGuid.Tables Then
                 sql = "SELECT TABLE_SCHEMA, TABLE_NAME, CASE TABLE_TYPE WHEN 'VIEW' THEN 'VIEW' ELSE 'TABLE' END AS TABLE_TYPE " &
                       "FROM information_schema.TABLES WHERE TABLE_SCHEMA = DATABASE()"
+            ElseIf schema = OleDbSchemaGuid.Procedures Then
+                sql = "SELECT ROUTINE_SCHEMA AS PROCEDURE_SCHEMA, ROUTINE_NAME AS PROCEDURE_NAME FROM information_schema.ROUTINES " &
+                      "WHERE ROUTINE_SCHEMA = DATABASE() AND ROUTINE_TYPE = 'PROCEDURE'"
             ElseIf schema = OleDbSchemaGuid.Procedure_Parameters Then
                 sql = "SELECT SPECIFIC_SCHEMA AS PROCEDURE_SCHEMA, SPECIFIC_NAME AS PROCEDURE_NAME, PARAMETER_NAME, ORDINAL_POSITION, " &
                       "DATA_TYPE, TRUE AS IS_NULLABLE FROM information_schema.PARAMETERS " &

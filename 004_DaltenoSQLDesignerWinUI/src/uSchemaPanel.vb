@@ -174,7 +174,9 @@ Public Class uSchemaPanel
     ''' <remarks></remarks>
     Public Sub Redraw()
         ' triggers the pnl_Surface.Paint event
-        pnl_Surface_Paint(Me.pnl_Surface, New PaintEventArgs(pnl_Surface.CreateGraphics(), pnl_Surface.Bounds))
+        Using g As Graphics = pnl_Surface.CreateGraphics()
+            pnl_Surface_Paint(Me.pnl_Surface, New PaintEventArgs(g, pnl_Surface.Bounds))
+        End Using
     End Sub
 
     ' Force props to refresh
@@ -197,7 +199,7 @@ Public Class uSchemaPanel
 
             If ui IsNot Nothing Then ui.Minimize()
 
-            Me.Schema.Tables(0).DrawLocation = New Rectangle(Me.Location, Me.DefaultTableSize)
+            Me.Schema.Tables(i).DrawLocation = New Rectangle(Me.Location, Me.DefaultTableSize)
         Next i
 
     End Sub
@@ -479,6 +481,7 @@ Public Class uSchemaPanel
                         'create recordsets for selected objects and import into the schema
                         GetDataSetsFromDB(fDB, Conn)
                     End If
+                    fDB.Dispose()
 
                 Catch ex As Exception
                     ' A failed open clears the way for the prompt on the next pass, so the user
@@ -709,7 +712,7 @@ Public Class uSchemaPanel
         Dim dt As System.Data.DataTable
         Dim dv As DataView
 
-        Dim fParamSpec As New fDBParamSpec
+        Dim fParamSpec As fDBParamSpec = Nothing
 
         Try
 
@@ -762,7 +765,7 @@ Public Class uSchemaPanel
             For Each drv As DataRowView In dv
 
                 'if a value is supplied and the parameter is not marked null
-                If Not CType(drv("Null"), Boolean) AndAlso Len(Trim(CType(drv("Value"), String))) > 0 Then
+                If (drv("Null") Is DBNull.Value OrElse Not CType(drv("Null"), Boolean)) AndAlso Len(Trim(CType(drv("Value"), String))) > 0 Then
                     ' Values are appended exactly as typed, with no quoting. For example, entries
                     ' 5 and 'A' give "5, 'A'", so text values must be entered with their quotes.
                     ParamReq.Append(drv("Value")).Append(", ")
@@ -778,7 +781,9 @@ Public Class uSchemaPanel
             Next
 
             'remove the last two characters (trailing comma and space)
-            ParamReq.Remove(ParamReq.Length - 2, 2)
+            If ParamReq.Length >= 2 Then
+                ParamReq.Remove(ParamReq.Length - 2, 2)
+            End If
 
             'return what the user has asked us to pass as parameters
             Return ParamReq.ToString
@@ -865,6 +870,13 @@ Public Class uSchemaPanel
             Next i
             dtOleSch(1).AcceptChanges()
             bLoaded(1) = True
+        Catch ex As Exception
+
+        End Try
+
+        Try
+            dtOleSch(2) = dbConn.GetOleDbSchemaTable(OleDbSchemaGuid.Procedures, Nothing)
+            bLoaded(2) = True
         Catch ex As Exception
 
         End Try
