@@ -108,7 +108,7 @@ Public Class uTable
             'mouse moved this much horizontally
             Dim ydiff As Integer = mousepos.Y - _StartXY.Y
             'mouse moved this much vertically
-            If _IsMinimized OrElse Size.Width - xdiff >= 104 OrElse Size.Height - ydiff >= 64 Then
+            If _IsMinimized OrElse Size.Width + xdiff >= 104 OrElse Size.Height + ydiff >= 64 Then
                 Width = Width + xdiff
                 Height = Height + ydiff
                 _StartXY = mousepos
