@@ -27,7 +27,9 @@ Namespace Editors
             Me.Format = DateTimePickerFormat.Short
             ' Width follows the measured text of the short date in the current culture, plus a
             ' fixed margin.
-            Me.Width = CInt(Me.CreateGraphics.MeasureString(Me.Text, Me.Font).Width) + 40
+            Using g As System.Drawing.Graphics = Me.CreateGraphics()
+                Me.Width = CInt(g.MeasureString(Me.Text, Me.Font).Width) + 40
+            End Using
         End Sub
 
         Protected Property OutputFormat() As String
