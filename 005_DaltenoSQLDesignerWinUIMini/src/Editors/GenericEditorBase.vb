@@ -271,11 +271,13 @@ Namespace Editors
         Protected Overrides Sub OnControlAdded(ByVal e As System.Windows.Forms.ControlEventArgs)
             AddHandler e.Control.LostFocus, AddressOf Me.ChildLostFocus
             AddHandler e.Control.Validating, AddressOf Me.ChildValidating
+            MyBase.OnControlAdded(e)
         End Sub
 
         Protected Overrides Sub OnControlRemoved(ByVal e As System.Windows.Forms.ControlEventArgs)
             RemoveHandler e.Control.LostFocus, AddressOf Me.ChildLostFocus
             RemoveHandler e.Control.Validating, AddressOf Me.ChildValidating
+            MyBase.OnControlRemoved(e)
         End Sub
 
 
