@@ -151,6 +151,8 @@ Namespace Editors
                     End If
                 Else
                     MessageBox.Show("The specified editor is invalid.", "SQLDesigner", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    myControl.Dispose()
+                    myControl = Nothing
                 End If
             Else
                 MessageBox.Show("There was no specified editor for this field/comparison type.", "SQLDesigner", MessageBoxButtons.OK, MessageBoxIcon.Error)
