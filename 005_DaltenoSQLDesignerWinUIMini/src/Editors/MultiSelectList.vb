@@ -112,7 +112,7 @@ Namespace Editors
                             For Each view In _DataSource
                                 ' Matching is exact and case-sensitive against the text of the
                                 ' valMember column.
-                                index = Array.IndexOf(_value, CStr(view.Item(valMember)))
+                                index = Array.IndexOf(_value, NullCorrect(view.Item(valMember)))
                                 If index > -1 Then
                                     ' c counts rows of _DataSource, so this relies on the list
                                     ' showing the rows in the same order. A bound DataTable lists
@@ -213,7 +213,7 @@ Namespace Editors
                         Exit Select
                 End Select
             End If
-            MyBase.ProcessCmdKey(msg, keyData)
+            Return MyBase.ProcessCmdKey(msg, keyData)
         End Function
 
     End Class
