@@ -206,6 +206,7 @@ Public Class SingleSelectList
                 ww = CInt(g.MeasureString(MyBase.GetItemText(o), f).Width) + sw
                 If w < ww Then w = ww
             Next
+            g.Dispose()
             Me.DropDownWidth = w
         End If
         MyBase.OnDropDown(e)
