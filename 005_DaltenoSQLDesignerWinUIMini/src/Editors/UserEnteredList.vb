@@ -99,6 +99,8 @@ Namespace Editors
                 EndEdit()
             End If
 
+            MyBase.OnLostFocus(e)
+
         End Sub
 
         Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
@@ -108,6 +110,8 @@ Namespace Editors
                     e.Cancel = True
                 End If
             End If
+
+            MyBase.OnValidating(e)
 
         End Sub
 
