@@ -83,7 +83,7 @@ Partial Public Class fUserPrompt
         'guarantee correct unsubscription
         If Not e.Cancel Then
             Dim ui As uPromptValueEntry
-            For Each c As Control In Me.Controls
+            For Each c As Control In Me.pnl_Main.Controls
                 If TypeOf c Is uPromptValueEntry Then
                     ui = CType(c, uPromptValueEntry)
                     For i As Integer = 0 To ui.EditorControlCount - 1
@@ -148,8 +148,12 @@ Partial Public Class fUserPrompt
         ' Recursive calls return False without showing anything, because only the outermost
         ' call shows the dialog.
         If Not formWasNull Then
-            f.ShowDialog()
-            Return (f.DialogResult = DialogResult.OK)
+            Try
+                f.ShowDialog()
+                Return (f.DialogResult = DialogResult.OK)
+            Finally
+                f.Dispose()
+            End Try
         End If
 
     End Function
