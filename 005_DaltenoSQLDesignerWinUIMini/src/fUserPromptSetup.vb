@@ -20,15 +20,16 @@ Partial Public Class fUserPromptSetup
     ''' to keep changes at close.
     ''' </summary>
     Public Shared Function ShowForm(ByRef Value As String) As System.Windows.Forms.DialogResult
-        Dim f As New fUserPromptSetup
-        ' Kept so the Closing handler can tell whether the text was changed.
-        f._InitialValue = Value
-        f.txt_Prompt.Text = Value
-        f.ShowDialog()
-        If f.DialogResult = DialogResult.OK Then
-            Value = f.txt_Prompt.Text
-        End If
-        Return f.DialogResult
+        Using f As New fUserPromptSetup
+            ' Kept so the Closing handler can tell whether the text was changed.
+            f._InitialValue = Value
+            f.txt_Prompt.Text = Value
+            f.ShowDialog()
+            If f.DialogResult = DialogResult.OK Then
+                Value = f.txt_Prompt.Text
+            End If
+            Return f.DialogResult
+        End Using
     End Function
 
     Private Sub fUserPromptSetup_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
