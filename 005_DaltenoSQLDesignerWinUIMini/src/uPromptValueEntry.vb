@@ -112,8 +112,8 @@ Imports Dalteno.SQLDesigner.Engine.Query
                     If intPos > 0 Then
                         ' display text up to next part
                         lbl.Text = " @" & Mid(fmt, 1, intPos - 1) & " "
-                        fmt = Mid(fmt, intPos - 1)
-                    ElseIf intPos = -1 Then
+                        fmt = Mid(fmt, intPos)
+                    Else
                         ' display remainder
                         lbl.Text = " @" & fmt & " "
                         fmt = String.Empty
@@ -124,6 +124,7 @@ Imports Dalteno.SQLDesigner.Engine.Query
                     pnl_ValuesArea.Controls.Add(lbl)
                     lbl.Dock = DockStyle.Left
                     lbl.BringToFront()
+                    Exit Sub
             End Select
             ' Drops the two-character code; a fmt of two or fewer characters becomes empty and
             ' ends the loop.
