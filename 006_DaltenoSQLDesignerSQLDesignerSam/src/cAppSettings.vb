@@ -92,9 +92,9 @@ Public Class cAppSettings
             If Value IsNot Nothing Then
                 Dim tNewElement As Xml.XmlNode = Settings.CreateElement(ID)
                 tNewElement.InnerText = Xml.XmlConvert.EncodeName(Value)
-                ' The new element goes under the document's first child, which is the root element
-                ' created above.
-                Settings.ChildNodes.Item(0).AppendChild(tNewElement)
+                ' The new element goes under the document's root element, created above or loaded
+                ' from the file.
+                Settings.DocumentElement.AppendChild(tNewElement)
             Else
                 Exit Sub
             End If
