@@ -130,6 +130,11 @@ Partial Public Class fDBSelector
         If DialogResult = DialogResult.OK Then
             ' SelectedIndex is -1 only when no engine is selected in the list.
             If cbo_DBMSType.SelectedIndex >= 0 Then
+                If cbo_DBMSType.SelectedIndex = Engine.Common.DatabaseEngineTypes.CustomDatabase AndAlso (DatabaseDateDelimiterChar.Text.Length = 0 OrElse DatabaseTokenDelimiterCharLeft.Text.Length = 0 OrElse DatabaseTokenDelimiterCharRight.Text.Length = 0) Then
+                    MessageBox.Show("The delimiter characters must each contain one character.", "Database Properties", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    e.Cancel = True
+                    Return
+                End If
                 'Store
                 Select Case _DBMSMode
                     Case DBMSModes.FileDatabase
@@ -149,6 +154,7 @@ Partial Public Class fDBSelector
                                 End If
                                 '           - Aborts the close of the form
                                 e.Cancel = True
+                                Return
                         End Select
                         ' The path is stored as name and directory separately; Load rebuilds it
                         ' with Path.Combine.
@@ -201,6 +207,8 @@ Partial Public Class fDBSelector
                 MessageBox.Show("The 'DBMS Engine Type' is not valid. Please choose a DBMS engine type.", "DBMS Engine Selection", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 e.Cancel = True
             End If
+        Else
+            RestoreDatabasePropertiesFromCache()
         End If
     End Sub
 
