@@ -292,6 +292,7 @@ Public Class fSample
         _HelpOverride = 6
         f.ShowDialog(Me)
         _HelpOverride = 0
+        f.Dispose()
     End Sub
 
     Private Sub mnu_DatabaseFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnu_DatabaseFile.Click
@@ -764,6 +765,7 @@ Public Class fSample
             EditSchema(Schema.SchemaGUID)
 
         End If
+        f.Dispose()
 
 
     End Sub
@@ -932,6 +934,7 @@ Public Class fSample
                     Query.ReturnSetGUI = qp_ReturnSet
                 End If
             End If
+            f.Dispose()
         Else
             MessageBox.Show("Could not load the specified Schema for the new query.", "Error Loading Schema", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
