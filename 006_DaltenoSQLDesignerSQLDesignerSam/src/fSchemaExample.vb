@@ -145,6 +145,7 @@ Public Class fSchemaExample
                     End If
                 End With
             Catch ex As Exception
+                Me.SchemaGUI.Schema.SchemaGUID = originalGUID
                 MessageBox.Show("Error saving Schema." & vbCrLf & vbCrLf & ex.Message, "Error Saving Schema", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 ' The dialog is disposed in Finally so it is released even when the save fails.
@@ -229,6 +230,8 @@ Public Class fSchemaExample
                 Finally
                     If Not importDataset Is Nothing Then importDataset.Dispose()
                 End Try
+            Else
+                importFile.Dispose()
             End If
         End With
     End Sub
