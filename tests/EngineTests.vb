@@ -80,7 +80,9 @@ Public Class EngineTests
         Directory.CreateDirectory(dir)
         Dim schema As cSchema = NewSampleSchema()
         Dim query As cQuery = NewSampleQuery(schema, "equals", "Smith")
+        query.ReturnFields.Item(0).AliasName = "Total"
         Dim expected As String = query.SQL()
+        Assert.Contains("` AS Total", expected)
         schema.SchemaToXMLFile("Sample.xds", dir)
         query.SaveQueryDefinition("Sample.xdq", dir)
 
@@ -104,6 +106,23 @@ Public Class EngineTests
 
         Dim loaded As New cSchema("Sample.xds", dir)
         Assert.Contains("Customers.`Full Name` SOUNDS LIKE 'Smith'", NewSampleQuery(loaded, "sounds like", "Smith").SQL())
+    End Sub
+
+    <Fact>
+    Public Sub ValidationBoundsOverflowAndFormat()
+        Dim query As cQuery = NewSampleQuery(NewSampleSchema(), "equals", "Smith")
+        Dim cnd As cCondition = query.WhereConditions.NewCondition()
+        cnd.ComparisonField = query.Schema.FindFieldByName("Orders.OrderID", False)
+        With cnd.ComparisonField.ValueEditorData
+            .PropElement(cValueEditorData.PropElementType.ValidationProp, "GTValue").PropValue = "9"
+            .PropElement(cValueEditorData.PropElementType.ValidationProp, "MaxChars").PropValue = "2"
+            .PropElement(cValueEditorData.PropElementType.ValidationProp, "Regex").PropValue = "^\d+$"
+        End With
+
+        Assert.True(Common.Validate(cnd, "10").Passed)
+        Assert.False(Common.Validate(cnd, "8").Passed)
+        Assert.False(Common.Validate(cnd, "100").Passed)
+        Assert.False(Common.Validate(cnd, "99999999999").Passed)
     End Sub
 
     <Fact>
