@@ -230,11 +230,11 @@ Partial Public Class uReturnGroup
             cm_GroupBehavior.Show(lnk_BannerText, lnk_BannerText.PointToClient(Cursor.Position))
         Else
             'Determine where the first link area starts to measure the location where the menu should show.
-            Dim hackX As Integer
+            Dim linkStartX As Integer
             Using g As System.Drawing.Graphics = Me.lnk_BannerText.CreateGraphics
-                hackX = CInt(g.MeasureString(Me.lnk_BannerText.Text.Substring(0, Me.lnk_BannerText.Links.Item(0).Start), Me.lnk_BannerText.Font).Width)
+                linkStartX = CInt(g.MeasureString(Me.lnk_BannerText.Text.Substring(0, Me.lnk_BannerText.Links.Item(0).Start), Me.lnk_BannerText.Font).Width)
             End Using
-            cm_GroupBehavior.Show(lnk_BannerText, lnk_BannerText.PointToClient(Me.PointToScreen(New Point(hackX, Me.lnk_BannerText.Bottom))))
+            cm_GroupBehavior.Show(lnk_BannerText, lnk_BannerText.PointToClient(Me.PointToScreen(New Point(linkStartX, Me.lnk_BannerText.Bottom))))
         End If
     End Sub
 
