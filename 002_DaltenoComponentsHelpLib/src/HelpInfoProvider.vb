@@ -368,7 +368,6 @@ Public Class HelpInfoProvider
         End If
     End Function
     Public Sub SetHelpMode(ByVal ctrl As Control, ByVal value As HelpModes)
-        If value = HelpModes.Inherit Then value = HelpModes.Inherit
         ' Inherit is never stored. Setting it removes the override, so the mode comes from the
         ' parents again.
         If value = HelpModes.Inherit Then
@@ -402,7 +401,6 @@ Public Class HelpInfoProvider
         End If
     End Function
     Public Sub SetHelpOnLineFormat(ByVal ctrl As Control, ByVal value As HelpInfoFormats)
-        If value = HelpInfoFormats.Inherit Then value = HelpInfoFormats.Inherit
         ' As with the mode, Inherit removes the entry instead of being stored.
         If value = HelpInfoFormats.Inherit Then
             If Not htHelpOnLineFormat Is Nothing Then
@@ -435,7 +433,6 @@ Public Class HelpInfoProvider
         End If
     End Function
     Public Sub SetHelpOffLineFormat(ByVal ctrl As Control, ByVal value As HelpInfoFormats)
-        If value = HelpInfoFormats.Inherit Then value = HelpInfoFormats.Inherit
         ' Inherit removes the entry, so the offline format is inherited again.
         If value = HelpInfoFormats.Inherit Then
             If Not htHelpOffLineFormat Is Nothing Then
@@ -468,7 +465,6 @@ Public Class HelpInfoProvider
         End If
     End Function
     Public Sub SetHelpNavigator(ByVal ctrl As Control, ByVal value As HelpContext)
-        If value = HelpContext.Inherit Then value = HelpContext.Inherit
         ' Inherit removes the entry, so the navigator comes from the parents again.
         If value = HelpContext.Inherit Then
             If Not htHelpNavigator Is Nothing Then
