@@ -217,12 +217,8 @@ Public Class UISettings
             End If
             ' With caching on, the change is only marked as dirty and stays in memory until Flush
             ' or the last CloseSurface.
-            If Instance._CacheChanges Then
-                Instance.Dirty = True
-            Else
-                Instance.Dirty = True
-                Flush()
-            End If
+            Instance.Dirty = True
+            If Not Instance._CacheChanges Then Flush()
         Else
             Throw New InvalidOperationException("The SQLDesigner Settings Engine is not running, so, you cannot save settings. " & _
                                                 UseMsg)
