@@ -332,7 +332,7 @@ Partial Public Class uReturnGroup
                     ' and "150%" is rejected.
                     Dim numValue As Integer = -1
                     Dim toEvaluate As String = val.Substring(0, PercentIndex)
-                    If IsNumeric(toEvaluate) AndAlso CDbl(toEvaluate) <= 100 AndAlso CDbl(toEvaluate) >= Integer.MinValue Then
+                    If IsNumeric(toEvaluate) AndAlso CDbl(toEvaluate) <= Integer.MaxValue AndAlso CDbl(toEvaluate) >= Integer.MinValue Then
                         numValue = CInt(toEvaluate)
                     End If
                     If numValue = -1 OrElse numValue > 100 Then
