@@ -191,12 +191,14 @@ Public Class fUserPrompt
         ' The form is only shown modally when this method created it. A form passed in is only
         ' populated, and the method then returns False.
         If Not NewInstance Then
-            f.ShowDialog()
-            ' True is returned only for OK, which includes answering Yes to the close-box
-            ' question. Cancel, Abort and No all return False.
-            Dim Result As Boolean = (f.DialogResult = System.Windows.Forms.DialogResult.OK)
-            f.Dispose()
-            Return Result
+            Try
+                f.ShowDialog()
+                ' True is returned only for OK, which includes answering Yes to the close-box
+                ' question. Cancel, Abort and No all return False.
+                Return (f.DialogResult = System.Windows.Forms.DialogResult.OK)
+            Finally
+                f.Dispose()
+            End Try
         End If
     End Function
 End Class
