@@ -71,6 +71,20 @@ Public Class EngineTests
         Assert.Matches("`Full Name` LIKE '%mit%'", NewSampleQuery(schema, "contains", "mit").SQL())
         Assert.Matches("`Full Name` IN\s+\(\s*'a', 'b'\s*\)", NewSampleQuery(schema, "in list", "a", "b").SQL())
         Assert.Matches("`Full Name` IS NULL", NewSampleQuery(schema, "Is null").SQL())
+
+        ' A negated group whose nested group yields nothing keeps its condition whole.
+        Dim negated As cQuery = NewSampleQuery(schema, "equals", "Smith")
+        negated.WhereConditions.GroupBehavior = GroupConjunctionTypes.NotAllConjunction
+        negated.WhereConditions.AddCondition(New cConditionGroup(negated, negated.WhereConditions, ConditionsModes.WhereClause))
+        Assert.Matches("NOT Customers.`Full Name` = 'Smith'\s*\)?\s*$", negated.SQL())
+    End Sub
+
+    <Fact>
+    Public Sub DateTokensGiveYearAndQuarterEndsInALeapYear()
+        Dim june As New DateTime(2024, 6, 1)
+        Assert.Equal(New DateTime(2024, 12, 31).ToString(cSchema.DatabaseDateFormat), cQuery.GetTokenValue("yearend", june))
+        Assert.Equal(New DateTime(2024, 6, 30).ToString(cSchema.DatabaseDateFormat), cQuery.GetTokenValue("qtrend", june))
+        Assert.Equal(New DateTime(2024, 12, 31).ToString(cSchema.DatabaseDateFormat), cQuery.GetTokenValue("thiscalyearend", june))
     End Sub
 
     <Fact>
@@ -106,6 +120,28 @@ Public Class EngineTests
 
         Dim loaded As New cSchema("Sample.xds", dir)
         Assert.Contains("Customers.`Full Name` SOUNDS LIKE 'Smith'", NewSampleQuery(loaded, "sounds like", "Smith").SQL())
+
+        ' Global settings of a schema that never loaded them export as an empty settings element.
+        cSchema.GlobalSettingsChangesAllowed = True
+        Assert.Contains("GlobalSettings", NewSampleSchema().ExportGlobalSettingsXML())
+        ' A collection made without a schema can still be changed.
+        Dim standalone As New cComparisonTypes()
+        standalone.Add(New cComparisonType(False, "sounds like", standalone))
+        standalone.Remove(standalone.Item(0))
+        Assert.True(standalone.NeedsSave(False))
+    End Sub
+
+    <Fact>
+    Public Sub SchemaWithCircularRelationsIsInvalid()
+        Dim schema As cSchema = NewSampleSchema()
+        Assert.True(schema.IsValid())
+        Dim ds As DataSet = schema.Tables.Item(0).DataTbl.DataSet
+        ds.Tables("Orders").Columns.Add("ShipToID", GetType(Integer))
+        ds.Relations.Add("CustomerShipments", ds.Tables("Customers").Columns("CustomerID"), ds.Tables("Orders").Columns("ShipToID"), False)
+        Dim circular As New cSchema(ds, Nothing)
+
+        Assert.False(circular.IsValid())
+        Assert.Throws(Of Exceptions.Schema.SchemaInvalidException)(Function() circular.IsValid(True))
     End Sub
 
     <Fact>
@@ -135,6 +171,16 @@ Public Class EngineTests
         Assert.Equal(String.Empty, query.SQL())
         Assert.NotNull(reported)
         Assert.Contains("value", reported.ToString())
+
+        ' When invalid criteria are left out, a criterion with no field still leaves the FROM clause whole.
+        CType(query.WhereConditions.ChildCondition(0), cCondition).ConditionValue(0) = "Smith"
+        query.WhereConditions.NewCondition()
+        cQuery.IgnoreInvalidQueryElements = True
+        Try
+            Assert.Matches("FROM\s+\(?\s*Customers INNER JOIN Orders", query.SQL())
+        Finally
+            cQuery.IgnoreInvalidQueryElements = False
+        End Try
     End Sub
 
 End Class

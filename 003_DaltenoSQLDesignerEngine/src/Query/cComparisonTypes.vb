@@ -444,9 +444,9 @@ Public Class cComparisonTypes
                 _globalHasChanged = value
             Else
                 _customHasChanged = value
-                ' Custom changes are also pushed to the owning schema, which needs a schema-owning
-                ' collection; the schema flag is only ever raised here, never cleared.
-                _schema.NeedsSaving = _schema.NeedsSaving Or value
+                ' Custom changes are also pushed to the owning schema, when there is one; the
+                ' schema flag is only ever raised here, never cleared.
+                If _schema IsNot Nothing Then _schema.NeedsSaving = _schema.NeedsSaving Or value
             End If
         End Set
     End Property

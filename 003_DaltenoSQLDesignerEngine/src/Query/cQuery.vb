@@ -1073,6 +1073,7 @@ Namespace Query
                         Return True
                     End If
                 End If
+                Return True
             ElseIf TypeOf ConditionObject Is cConditionGroup Then
                 Dim bCheck As Boolean
 
@@ -1213,6 +1214,7 @@ Namespace Query
                 Dim bUsesLike As Boolean = False
                 Dim bGroupAppendedContent As Boolean = False
                 If TypeOf (cg.ChildCondition(iCnt)) Is cConditionGroup Then
+                    iLenDelta = 0
 
                     'Check for AND/OR
 
@@ -2038,7 +2040,7 @@ Namespace Query
                 Case "cal"
                     YearDayDelta = 0
                     DTScriptToken = Mid(DTScriptToken, 4)
-                Case "else"
+                Case Else
                     YearDayDelta = 0
             End Select
 
@@ -2163,7 +2165,7 @@ Namespace Query
             d = d.AddDays(NormalDayOfYear + DayDelta)
 
             If DateTime.IsLeapYear(Year) Then
-                Dim LpD As Date = New Date(d.Year, 3, 1)
+                Dim LpD As Date = New Date(Year, 3, 1)
                 If d >= LpD Then d = d.AddDays(1)
             End If
             Return d

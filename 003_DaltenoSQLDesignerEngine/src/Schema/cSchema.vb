@@ -1561,7 +1561,7 @@ Namespace Schema
 				writer.WriteStartElement("GlobalSettings")
 
 				'Write Global Comparison types.
-				If cComparisonTypes.GetGlobalCollectionCount(Me._comparisonTypes) > 0 Then
+				If Me._comparisonTypes IsNot Nothing AndAlso cComparisonTypes.GetGlobalCollectionCount(Me._comparisonTypes) > 0 Then
 					writer.WriteStartElement("GlobalComparisonTypes")
 
 					'' '''''Obtain XML
@@ -1586,7 +1586,7 @@ Namespace Schema
 
 				' The ValueFunctions element is written whenever the list is not empty. If no
 				' entry has SQLDesignerScript set, the element stays empty.
-				If Me._ValueFunctions.Count > 0 Then
+				If Me.ValueFunctions.Count > 0 Then
 					writer.WriteStartElement("ValueFunctions")
 					For Each f As cValueFunction In Me._ValueFunctions
 						If f.SQLDesignerScript Then
@@ -2276,6 +2276,7 @@ Namespace Schema
 		''' <exception cref="Exceptions.Schema.SchemaInvalidException">If the schema is invalid.</exception>
 		Public Function IsValid(ByVal throwException As Boolean) As Boolean
 			If Me.ContainsCircularRelations Then
+				If Not throwException Then Return False
 				Throw New Exceptions.Schema.SchemaInvalidException("Schema contains circular relationships")
 			End If
 			Return True
