@@ -46,15 +46,28 @@ Public Class MiniTests
     <Fact>
     Public Sub PromptedValueEndsInTheSQL()
         Dim query As cQuery = PromptedQuery()
+        query.Schema.FindFieldByName("Customers.Full Name", False).ValueEditorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "MaxChars").PropValue = "5"
+        Dim message As String = Nothing, stayedOpen As Boolean
         WhenShown(Of Mini.fUserPrompt)(
             Sub(f)
                 Dim editor As Control = CType(f.Controls.Find("pnl_Main", True).Single().Controls.OfType(Of Mini.uPromptValueEntry).Single().EditorControl(0), Control)
+                ' A value that fails validation keeps the prompt open.
+                editor.Text = "Smithson"
+                WhenShown(Of Form)(
+                    Sub(box)
+                        message = box.Text
+                        box.Close()
+                    End Sub, GetType(Mini.fUserPrompt))
+                Click(f, "btn_OK")
+                stayedOpen = f.Visible
                 editor.Text = "Smith"
                 Click(f, "btn_OK")
             End Sub)
 
         Assert.Matches("WHERE[\s(]*Customers.`Full Name` = 'Smith'", query.SQL())
         Assert.False(_cancelled)
+        Assert.Equal("Validation Error", message)
+        Assert.True(stayedOpen)
     End Sub
 
     <Fact>

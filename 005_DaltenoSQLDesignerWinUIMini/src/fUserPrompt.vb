@@ -55,6 +55,7 @@ Partial Public Class fUserPrompt
                 value = value And CType(c, uPromptValueEntry).SaveEditors
             End If
         Next
+        If Not value Then Exit Sub
 
         Me.DialogResult = DialogResult.OK
         Me.Hide()

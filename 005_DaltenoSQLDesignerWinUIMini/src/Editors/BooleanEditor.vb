@@ -159,7 +159,7 @@ Namespace Editors
         Public Sub CancelEdit() Implements Dalteno.SQLDesigner.Engine.Common.ICustomEditor.CancelEdit
             If Not _editorFinished Then
                 _editorFinished = True
-                SelectedValue = _originalValue
+                SelectedValue = If(_originalValue, "")
                 RaiseEvent EditFinished(Me)
                 _editorFinished = False
             End If
