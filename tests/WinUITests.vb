@@ -55,6 +55,7 @@ Public Class WinUITests
         orders.Columns.Add("Customer", GetType(String))
         orders.Columns.Add("Placed", GetType(Date))
         orders.Columns.Add("Region", GetType(String))
+        orders.Columns.Add("Paid", GetType(Boolean))
         cSchema.GlobalSettingsFilePath = EngineTests.GlobalSettingsFile
         Dim criteria As uQueryPanel = Nothing
         Dim query As cQuery = BoundQuery(New cSchema(ds, Nothing), criteria)
@@ -80,6 +81,14 @@ Public Class WinUITests
         CType(listEditor, Editors.UserEnteredList).Value = New String() {"North", "West"}
         Assert.True(CType(listEditor, ICustomEditor).EndEdit())
 
+        ' Escape on a yes/no value that was never set leaves it unset.
+        Dim paid As cCondition = NewCondition(query, "Orders.Paid", "equals")
+        Dim booleanEditor As Control = OpenEditor(criteria, paid)
+        Assert.IsType(Of Editors.BooleanEditor)(booleanEditor)
+        CType(booleanEditor, ICustomEditor).CancelEdit()
+        Assert.Equal(0, CType(booleanEditor, ComboBox).SelectedIndex)
+        query.WhereConditions.DeleteCondition(paid)
+
         Dim sql As String = query.SQL()
         Assert.Contains("Orders.Customer = 'Smith'", sql)
         Assert.Contains("Orders.Placed > '2024-03-05'", sql)
@@ -95,13 +104,13 @@ Public Class WinUITests
         query.ReturnFields.Add(rf)
         rf.FieldName = "Orders.Amount"
         query.Schema.FindFieldByName("Customers.Full Name", False).ValueData.ValueDataType = ValueDataTypes.DataTableList
+        Dim names As New DataTable
+        names.Columns.Add("Name")
+        For Each name As String In {"Ann", "Bob", "Cy"}
+            names.Rows.Add(name)
+        Next
         AddHandler query.QueryNeedsOptionsList,
             Sub(q As cQuery, ByRef e As QueryNeedsOptionListEventArgs)
-                Dim names As New DataTable
-                names.Columns.Add("Name")
-                For Each name As String In {"Ann", "Bob", "Cy"}
-                    names.Rows.Add(name)
-                Next
                 e.OptionsList = names.DefaultView
                 e.ValueData.ValueDataValueID = "Name"
                 e.ValueData.ValueDataValueDisp = "Name"
@@ -131,6 +140,14 @@ Public Class WinUITests
                     End If
                 End Using
             Next
+
+            ' A null in the list serves as its blank entry, and a row added later shows in its place.
+            names.Rows.Add(DBNull.Value)
+            Dim singleValue As cCondition = NewCondition(query, "Customers.Full Name", "equals")
+            Dim singleEditor As Editors.SingleSelectList = CType(OpenEditor(criteria, singleValue), Editors.SingleSelectList)
+            names.Rows.Add("Dee")
+            Assert.Equal({"Ann", "Bob", "Cy", "", "Dee"}, singleEditor.Items.Cast(Of Editors.ComboBoxCustomDataSource.WrapperItem).Select(Function(i) i.Display))
+            query.WhereConditions.DeleteCondition(singleValue)
         End Using
         Assert.Matches("`Full Name` IN\s+\(\s*'Ann', 'Cy'\s*\)", query.SQL())
     End Sub
@@ -159,6 +176,16 @@ Public Class WinUITests
         CallFriend(criteria, "BuildValueMenu", NewCondition(query, "Orders.Placed", "equals"))
         Dim values As Menu = CType(criteria.GetType().GetProperty("cm_Values", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(criteria), Menu)
         Assert.Contains("Enter Value (with Time)", values.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
+
+        ' Cancelling the prompt text on a row whose value is a function keeps that function.
+        Dim monthStart As cCondition = NewCondition(query, "Orders.Placed", "greater than")
+        monthStart.ValueSourceType = ValueSourceTypes.FunctionResult
+        monthStart.ValueSourceTitle = "thismonthstart"
+        CType(values, CommonUI.ContextMenuEx).Owner = CType(monthStart.UIObject, uRowBase)
+        MiniTests.WhenShown(Of fUserPromptSetup)(Sub(f) MiniTests.Click(f, "btn_Cancel"))
+        CallFriend(criteria, "ValueClicked", New CommonUI.ValueMenuItem("Prompt", ValueSourceTypes.UserPrompt), Nothing)
+        Assert.Equal(ValueSourceTypes.FunctionResult, monthStart.ValueSourceType)
+        Assert.Equal("thismonthstart", monthStart.ValueSourceTitle)
     End Sub
 
     Private Shared Function CallFriend(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
@@ -194,6 +221,17 @@ Public Class WinUITests
         Assert.True(props("FieldDataType").IsReadOnly)
         props("FieldDisplayName").SetValue(grid.SelectedObject, "Customer name")
         Assert.Equal("Customer name", field.DisplayName)
+
+        ' The Editor Type dialog shows the mask page for plain text and clears an unticked case conversion.
+        Dim caseConversion As cValueEditorData.cPropertyElement = field.ValueEditorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Case")
+        caseConversion.PropValue = "Upper"
+        Using dialog As New fValueEditorSelect With {.Value = field.ValueEditorData}
+            CType(dialog.Controls.Find("rad_Editor_PlainText", True).Single(), RadioButton).Checked = True
+            Assert.Contains("tp_Mask", CType(dialog.Controls.Find("tab_Properties", True).Single(), TabControl).TabPages.Cast(Of TabPage).Select(Function(page) page.Name))
+            CType(dialog.Controls.Find("ckb_Val_ConvertTo", True).Single(), CheckBox).Checked = False
+            dialog.SaveProperties()
+        End Using
+        Assert.Equal(String.Empty, caseConversion.PropValue)
     End Sub
 
 End Class

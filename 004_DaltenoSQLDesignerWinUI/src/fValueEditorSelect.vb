@@ -148,6 +148,7 @@ Public Class fValueEditorSelect
         End If
         If MaskProp Then
             If Not tab_Properties.Contains(tp_Mask) Then
+                tab_Properties.TabPages.Add(tp_Mask)
             End If
         End If
         If ValProp Then
@@ -313,6 +314,8 @@ Public Class fValueEditorSelect
             Else
                 _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Case").PropValue = "Lower"
             End If
+        Else
+            _editorData.PropElement(cValueEditorData.PropElementType.ValidationProp, "Case").PropValue = String.Empty
         End If
         If ckb_Val_Regex.Checked Then
             ' A negative index means the user typed a pattern. Otherwise the StringTriplet's Value

@@ -77,8 +77,8 @@ Imports Dalteno.SQLDesigner.Engine.Schema
 
     Private Sub mnu_SelectLeft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_SelectLeft.Click
         mnu_SelectLeft.Checked = Not mnu_SelectLeft.Checked
-        ' Only the relation's flag changes here. JoinType keeps its value, and the icon follows
-        ' JoinType.
+        ' The relation's Join setter hands the new join type back to this marker, its RelationUI,
+        ' which sets JoinType and the icon.
         _relation.IncludeAllFromParent = mnu_SelectLeft.Checked
         CorrectJoinPic()
     End Sub

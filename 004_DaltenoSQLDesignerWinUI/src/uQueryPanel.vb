@@ -669,12 +669,12 @@ Imports Dalteno.SQLDesigner.Engine.Query
                                 ucr.Engine.ValueSourceTitle = sTitle
                             ' If the dialog is cancelled, the previous source type is
                             ' restored. A Value row gets an empty title and refreshed labels,
-                            ' and a Field row gets its old title back.
+                            ' and a Field or Function row gets its old title back.
                             Case Else
                                 If VSType = ValueSourceTypes.QueryEditor Then
                                     ucr.Engine.ValueSourceTitle = String.Empty
                                     ucr.RefreshValueLinkLabels()
-                                ElseIf VSType = ValueSourceTypes.FieldValue Then
+                                ElseIf VSType = ValueSourceTypes.FieldValue OrElse VSType = ValueSourceTypes.FunctionResult Then
                                     ucr.Engine.ValueSourceTitle = PrevTitle
                                 End If
                                 ucr.Engine.ValueSourceType = VSType

@@ -188,28 +188,29 @@ Public Class ComboBoxCustomDataSource
         ' Changes raised while RebuildList replaces the wrapper list are ignored.
         If _suppressEvents Then Return
 
-        ' Source index n maps to wrapper index n + 1, which holds only while the placeholder sits
-        ' at 0 and no source item was dropped by a filter.
+        ' Source index n maps to wrapper index n + 1 while the placeholder sits at 0, else to n.
+        ' This holds only while no source item was dropped by a filter.
+        Dim offset As Integer = If(_wrapperList.Count > 0 AndAlso _wrapperList(0).IsPlaceholder, 1, 0)
         Select Case e.ListChangedType
             Case ListChangedType.ItemAdded
                 Dim realItem = GetItemAt(e.NewIndex)
                 Dim wrap = CreateWrapper(realItem)
-                _wrapperList.Insert(e.NewIndex + 1, wrap)
+                _wrapperList.Insert(e.NewIndex + offset, wrap)
 
             Case ListChangedType.ItemDeleted
-                _wrapperList.RemoveAt(e.NewIndex + 1)
+                _wrapperList.RemoveAt(e.NewIndex + offset)
 
             Case ListChangedType.ItemChanged
                 Dim realItem = GetItemAt(e.NewIndex)
                 Dim wrap = CreateWrapper(realItem)
                 ' The changed item gets a fresh wrapper, so display and value are read again from
                 ' its members.
-                _wrapperList(e.NewIndex + 1) = wrap
+                _wrapperList(e.NewIndex + offset) = wrap
 
             Case ListChangedType.ItemMoved
-                Dim moved = _wrapperList(e.OldIndex + 1)
-                _wrapperList.RemoveAt(e.OldIndex + 1)
-                _wrapperList.Insert(e.NewIndex + 1, moved)
+                Dim moved = _wrapperList(e.OldIndex + offset)
+                _wrapperList.RemoveAt(e.OldIndex + offset)
+                _wrapperList.Insert(e.NewIndex + offset, moved)
 
             Case ListChangedType.Reset
                 RebuildList()
@@ -241,7 +242,7 @@ Public Class ComboBoxCustomDataSource
                             _wrapperList.Add(wrapper)
                             ' A source item with a Nothing or empty value already serves as the
                             ' blank entry, so no placeholder is added.
-                            If wrapper.Value Is Nothing OrElse String.IsNullOrEmpty(wrapper.Value) Then
+                            If wrapper.Value Is Nothing OrElse String.IsNullOrEmpty(wrapper.Value.ToString()) Then
                                 hasBlank = True
                             End If
                         End If
