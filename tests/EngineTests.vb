@@ -122,8 +122,13 @@ Public Class EngineTests
         Assert.Contains("Customers.`Full Name` SOUNDS LIKE 'Smith'", NewSampleQuery(loaded, "sounds like", "Smith").SQL())
 
         ' Global settings of a schema that never loaded them export as an empty settings element.
+        Dim changesAllowed As Boolean = cSchema.GlobalSettingsChangesAllowed
         cSchema.GlobalSettingsChangesAllowed = True
-        Assert.Contains("GlobalSettings", NewSampleSchema().ExportGlobalSettingsXML())
+        Try
+            Assert.Contains("GlobalSettings", NewSampleSchema().ExportGlobalSettingsXML())
+        Finally
+            cSchema.GlobalSettingsChangesAllowed = changesAllowed
+        End Try
         ' A collection made without a schema can still be changed.
         Dim standalone As New cComparisonTypes()
         standalone.Add(New cComparisonType(False, "sounds like", standalone))

@@ -2004,14 +2004,11 @@ Namespace Query
             Dim YearDelta As Integer
             Dim YearDayDelta As Integer
 
-            'Reference date and current year day evaluation
+            'Reference date evaluation
             If RefDate = Nothing Then
                 ' A default DateTime means no reference date was given, so the current date is
                 ' used.
                 RefDate = Today
-            End If
-            If DateTime.IsLeapYear(RefDate.Year) Then
-                If RefDate >= New DateTime(RefDate.Year, 3, 1) Then YearDayDelta += 1
             End If
 
             'Year Level Evaluation

@@ -1586,7 +1586,7 @@ Namespace Schema
 
 				' The ValueFunctions element is written whenever the list is not empty. If no
 				' entry has SQLDesignerScript set, the element stays empty.
-				If Me.ValueFunctions.Count > 0 Then
+				If Me._ValueFunctions IsNot Nothing AndAlso Me._ValueFunctions.Count > 0 Then
 					writer.WriteStartElement("ValueFunctions")
 					For Each f As cValueFunction In Me._ValueFunctions
 						If f.SQLDesignerScript Then
